@@ -9,8 +9,8 @@ Partial Public Class frmImrMain
     ''' suffix text + suffix number. For FILECOPY an extension is added as well. Other process types
     ''' get their extension later in procDragDrop from the format combo.
     ''' </summary>
-    Private Sub notate_imoutfn()
-        If (exit_notate_imoutfn = True) Then Exit Sub
+    Private Function notate_imoutfn() As String
+        If (exit_notate_imoutfn = True) Then Exit Function
 
         Dim im_shortname, infn, outfn, outpn, ext_im_sn As String
         Dim im_shortnameleft, currentfolder As String
@@ -93,7 +93,7 @@ Partial Public Class frmImrMain
                 ' If the name cannot be resolved to a path, the method returns and the output box
                 ' is left unchanged.
                 If currentfolder = "" Then
-                    Exit Sub
+                    Exit Function
                 Else
                     i_DotExtension = InStr(1, infn, ":")
                     currentfolder = fnPathOnly(currentfolder)
@@ -179,7 +179,7 @@ Partial Public Class frmImrMain
         End If
 
         tbImOutFN.Text = outfn
-    End Sub
+    End Function
 
     Private Sub btnPrefix_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPrefix.Click
         Dim tmpfn, pathout, nfn As String

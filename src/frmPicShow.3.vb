@@ -71,7 +71,7 @@ Partial Public Class frmPicShow
                                 ' The shown bitmap is built from cbuf, so it carries the alpha
                                 ' read by bmp32read and the file's resolution.
                                 pbim = New Bitmap(wimNew, himNew, Imaging.PixelFormat.Format32bppArgb)
-                                ret = imfromargbbuf(pbim, 0, 0, wimNew, himNew, cbuf(picmemid))
+                                ret = imfromargbbuf(pbim, 0, 0, wimNew, himNew, cbuf(picmemid), argbTranspPb1)
                                 pbim.SetResolution(dpiX, dpiY)
                                 diffsamesizeON = True
                             ElseIf extC = "ICO" Then
@@ -158,7 +158,7 @@ Partial Public Class frmPicShow
                     ' Bitmap opened from a file keeps the file locked until disposed.
                     Dim imNew As New Bitmap(Wimorg, Himorg, Imaging.PixelFormat.Format32bppArgb)
                     imNew.SetResolution(pbim.HorizontalResolution, pbim.VerticalResolution)
-                    imfromargbbuf(imNew, 0, 0, Wimorg, Himorg, cbuf(picmemid))
+                    imfromargbbuf(imNew, 0, 0, Wimorg, Himorg, cbuf(picmemid), argbTranspPb1)
                     ' AutoSize while the image is assigned sizes pb1 to it. Normal afterwards
                     ' keeps that size and leaves clipping to resize_sub.
                     pb1.SizeMode = PictureBoxSizeMode.AutoSize

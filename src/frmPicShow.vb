@@ -53,6 +53,9 @@ Partial Public Class frmPicShow
     Private pb1leftmin, pb1topmin, pb1leftmax, pb1topmax As Integer
     Public PixvalnewON As Boolean = False
     Public pixvalshownpicSTOP As Boolean = False
+    Private terminatedON, ppbe1Running As Boolean
+    Private pb1PaintCount, DzoomKeepCounter, pb1LeftOrg, pb1TopOrg, xs0, ys0, wReducedPb1, hReducedPb1 As Integer
+    Private pb1Imformd, pb1Imform As Image
 
     ''' <summary>
     ''' Both start at -1 rather than the Integer default of 0.

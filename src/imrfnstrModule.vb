@@ -170,8 +170,9 @@ Module imrfnstrModule
         Dim lynp As Integer
         Dim fdir, fdir0 As String
         Dim Rtn As String
-        ' Only drive paths ("X:\...") and UNC paths ("\\...") are handled; anything else gives "".
-        If InStr(fn, ":\") <> 2 And InStr(fn, "\\") <> 1 Then
+        ' Only drive paths ("X:\..."), UNC paths ("\\...") and rooted "/..." paths are handled; anything
+        ' else gives "".
+        If InStr(fn, ":\") <> 2 And InStr(fn, "\\") <> 1 And Left(fn, 1) <> "/" Then
             fnPathOnly = ""
             Exit Function
         End If
@@ -194,7 +195,7 @@ Module imrfnstrModule
             ' part before the last backslash is returned, keeping it for a drive root like "C:\".
             ' Otherwise fn is an existing folder and comes back unchanged.
             If fdir0 = fdir Then
-                lynp = InStrRev(fn, "\")
+                lynp = InStrRev(Replace(fn, "/", "\"), "\")
                 If lynp = 3 Then
                     fnPathOnly = Left(fn, lynp)
                 Else
@@ -244,9 +245,9 @@ Module imrfnstrModule
     Function fnOnly(ByRef pathfn As String) As String
         Dim lyn, lyn2 As Integer
         If pathfn <> "" Then
-            ' Without a backslash the whole string is returned; with a trailing backslash the
+            ' Without a backslash or slash the whole string is returned; with a trailing one the
             ' result is "".
-            lyn = InStrRev(pathfn, "\", -1, CompareMethod.Text)
+            lyn = InStrRev(Replace(pathfn, "/", "\"), "\", -1, CompareMethod.Text)
             lyn2 = Len(pathfn) - lyn
             fnOnly = Right(pathfn, lyn2)
         Else
