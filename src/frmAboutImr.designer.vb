@@ -46,7 +46,6 @@ Partial Class frmAboutImr
         'OKButton
         '
         resources.ApplyResources(Me.OKButton, "OKButton")
-        Me.OKButton.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.OKButton.Name = "OKButton"
         '
         'TableLayoutPanel1

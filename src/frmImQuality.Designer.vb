@@ -40,7 +40,6 @@ Partial Public Class frmImQuality
         Me.nudImQuality.Name = "nudImQuality"
         Me.nudImQuality.Size = New System.Drawing.Size(60, 19)
         Me.nudImQuality.TabIndex = 1
-        Me.nudImQuality.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
         '
         'btnOK
         '

@@ -31,9 +31,9 @@ Public Class frmImrBrowser
         lastp = NHIST
 
         If cultureCur = "ja-JP" Then
-            man_path = DirProgram & "\" & "ImrManual.html"
+            man_path = System.IO.Path.Combine(DirProgram, "ImrManual.html")
         Else
-            man_path = DirProgram & "\" & "imrManEng.html"
+            man_path = System.IO.Path.Combine(DirProgram, "imrManEng.html")
         End If
         WebBrowser1.Url = New Uri(man_path)
         Me.Width = 864
@@ -275,7 +275,7 @@ Public Class frmImrBrowser
             nTemp += 1
             iFound = 1
             nFound = 0
-            manTemp = DirProgram & "\" & "__imrBrowserTemp" & nTemp & ".html"
+            manTemp = System.IO.Path.Combine(DirProgram, "__imrBrowserTemp" & nTemp & ".html")
         Else
             iFound += 1
             ' After the last match it wraps to the first one and beeps.

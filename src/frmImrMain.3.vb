@@ -126,7 +126,7 @@ Partial Public Class frmImrMain
 
 
     ''' <summary>
-    ''' Looks up three files in DirProgram and records each missing one as a bit: imrManual.html =
+    ''' Looks up three files in DirProgram and records each missing one as a bit: ImrManual.html =
     ''' 1, Interop.Shell32.dll = 4, imagingrium.dll = 8. Returns -1 to abort, 0 when all are
     ''' present, otherwise the bit sum after the user declines to close.
     ''' </summary>
@@ -137,7 +137,7 @@ Partial Public Class frmImrMain
         Dim imr As Integer
         Dim rmsgstyle As MsgBoxStyle
 
-        filename = "imrManual.html"
+        filename = "ImrManual.html"
         fullpath = DirProgram & "\" & filename
         If Not (System.IO.File.Exists(fullpath)) Then
             rstr = filename

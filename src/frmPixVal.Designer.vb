@@ -53,14 +53,14 @@ Partial Public Class frmPixVal
         Me.tbPixVal.Multiline = True
         Me.tbPixVal.Name = "tbPixVal"
         Me.tbPixVal.ReadOnly = True
-        Me.tbPixVal.Size = New System.Drawing.Size(496, 236)
+        Me.tbPixVal.Size = New System.Drawing.Size(496, 206)
         Me.tbPixVal.TabIndex = 2
         Me.tbPixVal.WordWrap = False
         '
         'StatusStrip1
         '
         Me.StatusStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsslPixValComment})
-        Me.StatusStrip1.Location = New System.Drawing.Point(0, 284)
+        Me.StatusStrip1.Location = New System.Drawing.Point(0, 254)
         Me.StatusStrip1.Name = "StatusStrip1"
         Me.StatusStrip1.Size = New System.Drawing.Size(512, 22)
         Me.StatusStrip1.TabIndex = 3
@@ -74,7 +74,7 @@ Partial Public Class frmPixVal
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(512, 306)
+        Me.ClientSize = New System.Drawing.Size(512, 276)
         Me.Controls.Add(Me.StatusStrip1)
         Me.Controls.Add(Me.tbPixVal)
         Me.Controls.Add(Me.lblPos)

@@ -26,23 +26,11 @@ Public Class EngineTests
 
     <Fact>
     Public Sub Init_AlwaysRefusesAndShowsTheEngineMessage()
-        ' Every message box that imrdllinit opens is read and closed by a timer.
-        Dim shown As String = ""
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If TypeOf f Is frmMsgDialog Then
-                                       shown &= f.Controls.Find("Label1", True)(0).Text & "|"
-                                       f.Close()
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        Dim term As Double = imrdllinit(tmp("any.lic"), "en-US")
-        t.Stop()
+        Dim term As Double
+        Dim shown As List(Of String) = Answering("OK_Button", Sub() term = imrdllinit(tmp("any.lic"), "en-US"))
         Assert.Equal(DateSerial(1900, 11, 11).ToOADate(), term)
         Assert.True(priviria.My.MyProject.Forms.frmAboutImr.termDate < 0)
-        Assert.Contains("license was not accepted", shown)
+        Assert.Contains(shown, Function(m) m.Contains("license was not accepted"))
     End Sub
 
     <Fact>
@@ -143,6 +131,18 @@ Public Class EngineTests
     End Sub
 
     <Fact>
+    Public Sub ColourGain_BaseGainBrightensMidtonesInPlaceAndKeepsAlpha()
+        Dim gp As CGAINPAR
+        gp.coef.rk = 0.299 : gp.coef.gk = 0.587 : gp.coef.bk = 0.114
+        gp.gc.kg0 = 1.4 : gp.gc.c1 = 0.2 : gp.gc.kg1 = 1.4 : gp.gc.c2 = 0.4 : gp.gc.kg2 = 1.2 : gp.gc.nrep = 1
+        Dim c As ARGBBUF = buf(4, 80)
+        c.a(0) = 9
+        Assert.Equal(0, rgbcgain(921, c, c, 2, 2, gp))
+        Assert.True(c.g(3) > 80 AndAlso c.g(3) = c.r(3))
+        Assert.Equal(CByte(9), c.a(0))
+    End Sub
+
+    <Fact>
     Public Sub Scaling_ReduceAveragesAndIconCanvasPastes()
         Dim c As ARGBBUF = buf(16), o As ARGBBUF = buf(4)
         For i As Integer = 0 To 15
@@ -154,6 +154,17 @@ Public Class EngineTests
         imrCbuf2toCbuf1(o, 2, 2, big, 4, 4, 3, 3)                  ' clipped to one pixel
         Assert.Equal(CByte(25), big.r(15))
         Assert.Equal(CByte(9), big.r(14))
+    End Sub
+
+    <Fact>
+    Public Sub Gradation_RunsFromTheFirstLineToTheThirdClickInTheBitmap()
+        Dim bmp As New Bitmap(4, 2, PixelFormat.Format32bppArgb)
+        Dim c1, c2 As BGRACOL
+        c1.r = 255 : c1.a = 255 : c2.b = 255 : c2.a = 0
+        imrGradateArea(bmp, False, c1, False, c2, 0, 0, 0, 1, 3, 0)   ' the line x = 0, then a click at x = 3
+        Assert.Equal(Color.FromArgb(255, 255, 0, 0), bmp.GetPixel(0, 1))
+        Assert.Equal(Color.FromArgb(170, 170, 0, 85), bmp.GetPixel(1, 0))
+        Assert.Equal(0, bmp.GetPixel(3, 1).A)
     End Sub
 
     <Fact>

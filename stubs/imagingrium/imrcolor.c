@@ -170,7 +170,7 @@ static double tone(const DYNRNG *d, double x)
 static double ramp(double x, double a, double b) { return x <= a ? 0 : x >= b ? 1 : (x - a) / (b - a); }
 
 /* Point stages of method 921 on one pixel (0..1): tone curve (dr); luma gain (gc); per-channel
- * curve (gcrgbctrl); saturation gain (gccmax) held back on near-grey or dark pixels by
+ * curve (gcrgbctrl) rescaled to keep the luma, so it only rebalances the channels; saturation gain (gccmax) held back on near-grey or dark pixels by
  * suppress/1024 (chroma ramp n1..n2, luma ramp y1..y2, in 0..255 units); shadow curve (gcshd) by
  * ShadowType: 1/3 per channel, 2/5 on luma, 4 on Cmax. COLSAT is not used. */
 static void cgain_px(double *c, const CGAINPAR *p)
@@ -179,8 +179,11 @@ static void cgain_px(double *c, const CGAINPAR *p)
     if (p->dr.onoff) for (int i = 0; i < 3; i++) c[i] = fmin(1, fmax(0, tone(&p->dr, c[i])));
     for (int n = 0; n < p->gc.nrep; n++)
         if ((y = imr_luma(c[0], c[1], c[2])) > 0) scale3(c, gcurve(&p->gc, y) / y);
-    for (int n = 0; n < p->gcrgbctrl.nrep; n++)
+    for (int n = 0; n < p->gcrgbctrl.nrep; n++) {
+        y = imr_luma(c[0], c[1], c[2]);
         for (int i = 0; i < 3; i++) c[i] = gcurve(&p->gcrgbctrl, c[i]);
+        if ((m = imr_luma(c[0], c[1], c[2])) > 0) scale3(c, y / m);
+    }
     for (int n = 0; n < p->gccmax.nrep; n++) {
         m = MAX3(c[0], c[1], c[2]); mn = MIN3(c[0], c[1], c[2]); y = imr_luma(c[0], c[1], c[2]);
         if (m <= 0 || m == mn) break;

@@ -1,0 +1,67 @@
+Imports System.Text
+Imports System.Windows.Forms
+Imports Xunit
+Imports priviria
+
+''' <summary>Help → Manual (frmImrBrowser keyword search) and Help → About (frmAboutImr).</summary>
+Public Class HelpTests
+
+    Private Shared ReadOnly outDir As String = IO.Path.GetDirectoryName(GetType(frmImrBrowser).Assembly.Location)
+
+    ''' <summary>Opens the manual of the culture and clicks Find with the keyword.</summary>
+    Private Shared Function search(ByVal culture As String, ByVal keyword As String, ByRef copy As String) As List(Of String)
+        cultureCur = culture
+        DirProgram = outDir
+        Dim f As New frmImrBrowser
+        Dim seen As List(Of String) = TestUi.Answering("OK_Button", Sub()
+                                                                          f.Show()
+                                                                          f.tstbSearch.Text = keyword
+                                                                          f.tsbFind.PerformClick()
+                                                                      End Sub)
+        Dim files() As String = IO.Directory.GetFiles(outDir, "*__imrBrowserTemp*.html")
+        copy = If(files.Length > 0, IO.File.ReadAllText(files(0), Encoding.GetEncoding(932)), Nothing)
+        f.Close()
+        Return seen
+    End Function
+
+    <Fact>
+    Public Sub ManualSearch_JapaneseKeyword_WritesCopyWithAnchorsAndRemovesItOnClose()
+        Dim copy As String = Nothing
+        ' Mono's WebBrowser has no engine, so the program may report its failed navigation; the
+        ' keyword itself must not be reported missing.
+        Dim seen As List(Of String) = search("ja-JP", "線画", copy)
+        Assert.DoesNotContain(seen, Function(p) p.Contains("見つかりません"))
+        Assert.NotNull(copy)
+        Assert.Contains("<a name=""imrINDEX1x1""></a>", copy)
+        Assert.Contains("<a name=""imrINDEX1x2""></a>", copy)
+        Assert.Empty(IO.Directory.GetFiles(outDir, "*__imrBrowserTemp*.html"))
+    End Sub
+
+    <Fact>
+    Public Sub ManualSearch_KeywordNotInPage_IsReportedAndWritesNoCopy()
+        Dim copy As String = Nothing
+        Dim seen As List(Of String) = search("en-US", "zebra", copy)
+        Assert.Equal({"""zebra"" cannot be found."}, seen.ToArray())
+        Assert.Null(copy)
+    End Sub
+
+    <Fact>
+    Public Sub About_RefusedLicence_ShowsUnknownOwnerAndFallbackTerm_AgreeStoresAgreement()
+        cultureCur = "en-US"
+        Dim seen As List(Of String) = TestUi.Answering("OK_Button", Sub() imrdllinit(IO.Path.Combine(outDir, "imagingrium.lic"), "en-US"))
+        Assert.Contains("Please check license file: imagingrium.lic, if it is proper.", seen)
+        priviria.My.MySettingsProperty.Settings.LicAgreeFlag = False
+        Dim f As frmAboutImr = priviria.My.MyProject.Forms.frmAboutImr   ' the instance imrdllinit gives termDate
+        f.Show()
+        Assert.Equal("License Owner: The license owner is not clear.", f.lblLicensee.Text)
+        Assert.Equal("License Termination: November 11, 1900", f.lblTerminationDay.Text)
+        Assert.StartsWith("Version Number: Ver.", f.LabelVersion.Text)
+        Assert.Equal("Agree", f.OKButton.Text)
+        Assert.True(f.NGButton.Visible)
+        f.rbJp.Checked = True
+        Assert.Equal("本ソフトウエアのライセンス終了期日: 1900年11月11日", f.lblTerminationDay.Text)
+        Assert.Equal("同意する", f.OKButton.Text)
+        f.OKButton.PerformClick()
+        Assert.True(priviria.My.MySettingsProperty.Settings.LicAgreeFlag)
+    End Sub
+End Class
