@@ -61,9 +61,16 @@ Public Class frmImrJporEn
             Me.Left = .Left + .Width / 2 - Me.Width / 2
         End With
 
-        Me.ShowInTaskbar = False
         Me.Hide()
         frmImrMain.Activate()
+    End Sub
+    ''' <summary>
+    ''' Mono makes the start form visible after Load, and a window whose taskbar setting changes
+    ''' during Load can't be shown again, so both are done once it has been shown.
+    ''' </summary>
+    Private Sub frmImrJporEn_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        Me.ShowInTaskbar = False
+        Me.Hide()
     End Sub
     Private Sub Form1_FormClosing(ByVal sender As Object, _
     ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -72,8 +79,8 @@ Public Class frmImrJporEn
         If (closefrmImrJporEnflag = False) Then
             '閉じるボタンを無効とする
             e.Cancel = True
-            Me.Visible = False
             Me.ShowInTaskbar = False
+            Me.Visible = False
         End If
     End Sub
 
@@ -87,8 +94,8 @@ Public Class frmImrJporEn
         End If
 
         If (My.Settings.culture = cultureCur) Then
-            Me.Visible = False
             Me.ShowInTaskbar = False
+            Me.Visible = False
         Else
             res = myMsgBox("To change language, this software must be closed." & vbCrLf & _
                            "Will you close it?" & vbCrLf & _
@@ -102,8 +109,8 @@ Public Class frmImrJporEn
                 frmImrMain.Close()
             Else
                 necessaryToConfirmExitingThisSoftware = True
-                Me.Visible = False
                 Me.ShowInTaskbar = False
+                Me.Visible = False
             End If
         End If
     End Sub

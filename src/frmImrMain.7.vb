@@ -61,9 +61,9 @@ Partial Public Class frmImrMain
         outfn = tbPrefix.Text
 
         ' The prefix is already a folder path when it starts with a drive ("C:\" at position 2) or
-        ' with "\\". Otherwise the folder is taken from the input name and the prefix is used only
+        ' with "\\" or "/". Otherwise the folder is taken from the input name and the prefix is used only
         ' as a name part.
-        If InStr(1, outfn, ":\") = 2 Or InStr(1, outfn, "\\") = 1 Then
+        If InStr(1, outfn, ":\") = 2 Or InStr(1, outfn, "\\") = 1 Or Microsoft.VisualBasic.Left(outfn, 1) = "/" Then
             currentfolder = fnPathOnly(outfn)
             ' Despite its name, this holds the position of the first colon. A colon past position
             ' 2 means the name is not a drive path, so the short name is the text after that
@@ -83,7 +83,7 @@ Partial Public Class frmImrMain
                 If Len(currentfolder) = 3 Then currentfolder = Microsoft.VisualBasic.Left(currentfolder, 2)
                 im_shortname = fnDelExtension(infn)
                 im_shortname = fnOnly(im_shortname)
-            ElseIf InStr(1, infn, "\\") = 1 Then
+            ElseIf InStr(1, infn, "\\") = 1 Or Microsoft.VisualBasic.Left(infn, 1) = "/" Then
                 currentfolder = fnPathOnly(infn)
                 im_shortname = fnDelExtension(infn)
                 im_shortname = fnOnly(im_shortname)
@@ -102,7 +102,8 @@ Partial Public Class frmImrMain
                 End If
             End If
 
-            outfn = currentfolder + "\" & tbPrefix.Text
+            ' A "/" path is joined with "/", which GDI+ saving needs.
+            outfn = currentfolder + IIf(Microsoft.VisualBasic.Left(currentfolder, 1) = "/", "/", "\") & tbPrefix.Text
         End If
 
         If cbImInFn.Checked Then outfn = outfn & im_shortname
@@ -221,8 +222,8 @@ Partial Public Class frmImrMain
         ' it is set.
         imrFileNameDialogOpen = True
         If FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            ' The trailing "\" lets notate_imoutfn recognise the prefix as a folder path.
-            tbPrefix.Text = FolderBrowserDialog1.SelectedPath & "\"
+            ' The trailing separator ("\" or "/") lets notate_imoutfn recognise the prefix as a folder path.
+            tbPrefix.Text = FolderBrowserDialog1.SelectedPath & IO.Path.DirectorySeparatorChar
         End If
         imrFileNameDialogOpen = False
     End Sub

@@ -308,6 +308,8 @@ Partial Public Class frmImrMain
         ' change file copy ipp
         imProcType = IPTYPE.FILECOPY
         ipp = ipCur.fc
+        ' File Copy keeps 0 in these hidden boxes; a minimum of 1 left by Line Drawing made Defaults throw.
+        nudProcLevel.Minimum = 0 : nudEdgeLevel.Minimum = 0
 
         ' reflect new ipp to all controls
         cbProcLevel.Checked = ipp.cbproclevel

@@ -214,6 +214,8 @@ Partial Public Class frmImrMain
             ' tbImInFN.
             Return (idx1)
         End If
+        ' Without a clipboard image this returned 0, and the caller read window 0 (an error when empty).
+        Return -1
     End Function
 
     ''' <summary>

@@ -7,6 +7,9 @@ Public Class frmMsgDialog
     Public MBStyle As MsgBoxStyle    '  VbOKOnly, VbOKCancel, VbYesNo、Ignore
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         Dim a As Integer
+        ' Set first: on Mono setting DialogResult closes the modal form at once, and FormClosing
+        ' would otherwise turn the answer into the negative one.
+        retdone = True
         a = MBStyle And &HFF
         Select Case a
             Case MsgBoxStyle.OkOnly   ' 0

@@ -102,6 +102,9 @@ Partial Public Class frmPicShow
                     Exit Sub
                 End Try
 
+                ' libgdiplus reads 0 dpi from a file without a resolution (GDI+ gives 96), and a 0 dpi
+                ' made SetResolution below throw.
+                If pbim.HorizontalResolution <= 0 Or pbim.VerticalResolution <= 0 Then pbim.SetResolution(96, 96)
                 palettepb1 = pbim.Palette
 
                 curImdisp.lastOKpath_in = pathname

@@ -54,6 +54,8 @@ Partial Public Class frmPicShow
                         .Panel1.BackColor = pcBackColor
                         .pb1Left = pb1Left
                         .pb1Top = pb1Top
+                        ' The zoom already in force keeps its paint from re-centring the copied offset.
+                        .pb1zm = pb1zm : .pb1DrawLeftClickDownON = True
                         ' Maximised state is passed on, but a normal window never un-maximises the
                         ' others.
                         If Me.WindowState = FormWindowState.Maximized Then

@@ -108,7 +108,7 @@ Module imrDLLcallModule
         Dim fillutout5 As Integer
         Dim filaddsubt As Integer
     End Structure
-    Private Declare Function imr_init Lib "imagingrium" Alias "_imr_init@8" (ByVal licenseowner As String, ByVal fnlic As String) As Integer
+    Private Declare Function imr_init Lib "imagingrium" Alias "_imr_init@8" (<MarshalAs(UnmanagedType.LPStr)> ByVal licenseowner As String, ByVal fnlic As String) As Integer
     Private Declare Function imr_culture Lib "imagingrium" Alias "_imr_culture@4" (ByVal cul As String) As Integer
     '**************************************************************************************************************
     Private Declare Function imr_dllmsgread Lib "imagingrium" Alias "_imr_dllmsgread@4" (ByVal st As String) As Integer

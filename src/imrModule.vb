@@ -412,6 +412,6 @@ End Module
 ''' <summary>The VB6 App object: Path is the program's folder.</summary>
 Public Module App
     Public Function Path() As String
-        Return System.Windows.Forms.Application.StartupPath
+        Return System.IO.Path.GetDirectoryName(GetType(App).Assembly.Location)
     End Function
 End Module

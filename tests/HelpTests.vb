@@ -29,10 +29,11 @@ Public Class HelpTests
         Dim copy As String = Nothing
         ' Mono's WebBrowser has no engine, so the program may report its failed navigation; the
         ' keyword itself must not be reported missing.
-        Dim seen As List(Of String) = search("ja-JP", "線画", copy)
+        Dim seen As List(Of String) = search("ja-JP", "画像ウィンドウ", copy)
         Assert.DoesNotContain(seen, Function(p) p.Contains("見つかりません"))
         Assert.NotNull(copy)
-        Assert.Contains("<a name=""imrINDEX1x1""></a>", copy)
+        ' The first match is link text, so its anchor goes before the link.
+        Assert.Contains("<a name=""imrINDEX1x1""></a><a href=""#view"">画像ウィンドウ", copy)
         Assert.Contains("<a name=""imrINDEX1x2""></a>", copy)
         Assert.Empty(IO.Directory.GetFiles(outDir, "*__imrBrowserTemp*.html"))
     End Sub

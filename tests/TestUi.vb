@@ -4,7 +4,8 @@ Imports System.Collections.Generic
 Friend Module TestUi
     ''' <summary>
     ''' Runs action; each frmMsgDialog that opens meanwhile is answered with the button named
-    ''' btnName (OK_Button or Cancel_Button). Returns the prompts that were shown.
+    ''' btnName (OK_Button or Cancel_Button), or with OK_Button where that one is hidden. Returns the
+    ''' prompts that were shown.
     ''' </summary>
     Friend Function Answering(ByVal btnName As String, ByVal action As Action) As List(Of String)
         Dim seen As New List(Of String)
@@ -14,7 +15,9 @@ Friend Module TestUi
                                    Dim d As frmMsgDialog = TryCast(f, frmMsgDialog)
                                    If d IsNot Nothing AndAlso d.Visible Then
                                        seen.Add(d.Label1.Text)
-                                       CType(d.Controls.Find(btnName, True)(0), Button).PerformClick()
+                                       Dim b As Button = CType(d.Controls.Find(btnName, True)(0), Button)
+                                       If Not b.Visible Then b = CType(d.Controls.Find("OK_Button", True)(0), Button)
+                                       b.PerformClick()
                                        Exit For
                                    End If
                                Next

@@ -858,7 +858,7 @@ Namespace My
         
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("0, 0")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("112, 120")>  _
         Public Property undDegreeLocation() As Global.System.Drawing.Point
             Get
                 Return CType(Me("undDegreeLocation"),Global.System.Drawing.Point)

@@ -1,0 +1,97 @@
+Imports System.Collections.Generic
+Imports System.Globalization
+Imports System.Threading
+
+''' <summary>
+''' The start: frmImrMain's Load runs imrinit (file check, the engine's culture and licence, the
+''' defaults and the agreement) against the refusing engine stand-in.
+''' </summary>
+Public Class StartTests
+    Private Shared ReadOnly S As Global.priviria.My.MySettings = Global.priviria.My.MySettings.Default
+    Private Shared ReadOnly About As frmAboutImr = priviria.My.MyProject.Forms.frmAboutImr
+
+    ''' <summary>Shows f while message boxes are answered with No/OK and About with aboutButton.</summary>
+    Private Shared Function Starting(ByVal f As Form, ByVal aboutButton As String) As List(Of String)
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 30}
+        AddHandler t.Tick, Sub()
+                               If About.Visible Then CType(About.Controls.Find(aboutButton, True)(0), Button).PerformClick()
+                           End Sub
+        t.Start()
+        Try
+            Return TestUi.Answering("Cancel_Button", Sub() f.Show())
+        Finally
+            t.Stop()
+        End Try
+    End Function
+
+    Private Shared Sub Quit(ByVal f As Form)
+        necessaryToConfirmExitingThisSoftware = False
+        f.Close()
+        f.Dispose()
+        necessaryToConfirmExitingThisSoftware = True
+    End Sub
+
+    <Fact>
+    Public Sub StartReachesTheMainWindowInExpiredModeWithTheRefusingEngine()
+        cultureCur = "en-US"
+        S.LicAgreeFlag = True
+        Dim f As New frmImrMain
+        Dim shown As List(Of String) = Starting(f, "OKButton")
+        Try
+            Assert.True(f.Visible)
+            Assert.Contains(shown, Function(p) p.Contains("Interop.Shell32.dll"))
+            Assert.Contains(shown, Function(p) p.Contains("(-100)"))
+            Assert.True(lic_term_date < cur_date)
+            Assert.False(f.imrColGainCToolStripMenuItem.Enabled)
+            Assert.False(f.WhiteBalanceToolStripMenuItem.Enabled)
+            Assert.False(f.IcoSaveToolStripMenuItem.Enabled)
+            Assert.Equal(frmImrMain.IPTYPE.OUTLINE, f.imProcType)
+        Finally
+            Quit(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AgreementFlagDecidesBetweenTheDialogAndTheMainWindow()
+        cultureCur = "en-US"
+        S.LicAgreeFlag = False
+        Dim refused As New frmImrMain
+        Dim shown As List(Of String) = Starting(refused, "NGButton")
+        Assert.Contains("This software is closed because there is no agreement.", shown)
+        Assert.False(S.LicAgreeFlag)
+        Assert.False(refused.Visible)
+        refused.Dispose()
+
+        Dim agreed As New frmImrMain
+        shown = Starting(agreed, "OKButton")
+        Try
+            Assert.True(S.LicAgreeFlag)
+            Assert.True(agreed.Visible)
+            Assert.DoesNotContain("This software is closed because there is no agreement.", shown)
+        Finally
+            Quit(agreed)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LanguageSettingPicksTheCulture()
+        Dim ui As CultureInfo = Thread.CurrentThread.CurrentUICulture, cc As CultureInfo = Thread.CurrentThread.CurrentCulture
+        S.LicAgreeFlag = True
+        Try
+            For Each c As String In {"ja-JP", "en-US"}
+                S.culture = c
+                Dim j As New frmImrJporEn
+                Starting(j, "OKButton")
+                Assert.Equal(c, cultureCur)
+                Assert.Equal(If(c = "ja-JP", "", "en-US"), Thread.CurrentThread.CurrentUICulture.Name)
+                Assert.Equal(c = "ja-JP", j.RadioButtonJP.Checked)
+                Quit(priviria.My.MyProject.Forms.frmImrMain)
+                j.closefrmImrJporEnflag = True
+                j.Close()
+            Next
+        Finally
+            Thread.CurrentThread.CurrentUICulture = ui : Thread.CurrentThread.CurrentCulture = cc
+            cultureCur = "en-US" : S.culture = ""
+        End Try
+    End Sub
+End Class
