@@ -168,6 +168,7 @@ Public Class frmImrBrowser
         Dim ahtop As Integer
 
         ' The current position is saved before the jump, so Back returns to it.
+        If WebBrowser1.Document Is Nothing Then Exit Sub ' no page loaded (no HTML engine)
         histdir = 0
 
         ahtop = histtop2scrolltop(hist_top(curp))
