@@ -124,8 +124,9 @@ Partial Public Class frmPicShow
                             nEntries = .Entries.Length
                             For i = 0 To nEntries - 1
                                 With .Entries(i)
-                                    ipal(i) = CInt(.A) * 16777216 + CInt(.R) * 65536 + _
-                                                CInt(.G) * 256 + CInt(.B)
+                                    ' CInt(.A) * 16777216 overflowed for any alpha of 128 or more, so no
+                                    ' paletted image opened; ToArgb packs the same ARGB bits.
+                                    ipal(i) = .ToArgb()
                                 End With
                             Next
                         End With

@@ -849,7 +849,8 @@ Partial Public Class frmPicShow
             End If
         End If
 
-        If frmAffine_picmemid >= 0 And isLeftMousebtnDownPB1 Then
+        ' Only the image the rotation dialog serves: a click on another image set its points.
+        If frmAffine_picmemid = picmemid And isLeftMousebtnDownPB1 Then
             x = ximfromzoom(xz)
             y = yimfromzoom(yz)
             frmAffine.setline(x, y)

@@ -646,7 +646,9 @@ Partial Public Class frmPicShow
 		Dim ipb2, w, h, ww, hh, bufsize As Integer
 		Dim g As System.Drawing.Graphics
 		
-		If Not System.Windows.Forms.Clipboard.ContainsImage() Then
+		' Mono says it holds an image yet GetImage gives Nothing; the overlay id taken below then
+		' stopped the window from painting.
+		If Not System.Windows.Forms.Clipboard.ContainsImage() OrElse System.Windows.Forms.Clipboard.GetImage Is Nothing Then
 			Exit Sub
 		End If
 		

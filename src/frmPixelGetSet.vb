@@ -265,10 +265,11 @@ Public Class frmPixelGetSet
     End Sub
 
     ''' <summary>
-    ''' Pixel undo runs only while an image is active. The picture is redrawn in either case.
+    ''' Pixel undo runs while the dialog is bound to a picture. The picture is redrawn in either case.
     ''' </summary>
     Private Sub btnBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBack.Click
-        If imrModule.curImdisp.picmemid_act >= 0 Then
+        ' Tested the activated window (curImdisp.picmemid_act), which stays -1 until a picture is activated, so Undo Point did nothing.
+        If frmPixelGetSet_picmemid >= 0 Then
             pixelColBack_pb1()
         End If
         With imrModule.PicshowNew(frmPixelGetSet_picmemid)

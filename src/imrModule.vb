@@ -133,12 +133,11 @@ Public Module imrModule
     ''' or Ignore when an OK-only box is closed from the title bar.
     ''' </summary>
     Public Function myMsgBox(ByVal prompt As String, Optional ByVal buttons As MsgBoxStyle = MsgBoxStyle.OkOnly, Optional ByVal title As String = "") As MsgBoxResult
-        Using dlg As New frmMsgDialog
-            dlg.MBStyle = buttons
-            dlg.Label1.Text = prompt
-            dlg.Text = title
-            Return CType(dlg.ShowDialog(), MsgBoxResult)
-        End Using
+        Dim dlg As New frmMsgDialog
+        dlg.MBStyle = buttons
+        dlg.Label1.Text = prompt
+        dlg.Text = title
+        Return CType(dlg.ShowDialog(), MsgBoxResult)
     End Function
 
     ''' <summary>

@@ -309,4 +309,84 @@ Public Class ViewerTests
         Assert.Equal(p.picmemid, curImdisp.picmemid_in)
     End Sub
 
+    Private Shared ReadOnly Property F As priviria.My.MyProject.MyForms
+        Get
+            Return priviria.My.MyProject.Forms
+        End Get
+    End Property
+
+    Private Shared Sub Click(ByVal p As frmPicShow, ByVal x As Integer, ByVal y As Integer)
+        Fire(p.pb1, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
+        Fire(p.pb1, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
+    End Sub
+
+    <Fact>
+    Public Sub RotateArbitrary_TwoClicksGiveTheAngleExecuteTurnsAndRestoreReturns()
+        Dim p As frmPicShow = Open(40, 20, "ra")
+        Dim q As frmPicShow = Open(30, 30, "rq")
+        p.RotateArbitraryToolStripMenuItem.PerformClick()
+        Click(p, 0, 0)
+        Fire(p.pb1, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 15, 15, 0))   ' the line follows the mouse
+        Click(p, 15, 15)
+        Click(q, 7, 9)                                  ' another image's click is not a point
+        Assert.Equal(0D, F.frmAffine.nudx1.Value)
+        Assert.Equal(-45D, F.frmAffine.nudDegree.Value)
+        F.frmAffine.btnExe.PerformClick()
+        Assert.Equal(42, p.Wimorg) : Assert.Equal(42, p.Himorg)
+        Assert.EndsWith("rot-45", p.picname)
+        F.frmAffine.btnInitImBack.PerformClick()
+        Assert.Equal(New Size(40, 20), p.pb1.Image.Size)
+        Assert.Equal(Col(39, 19).ToArgb(), Px(p, 39, 19).ToArgb())
+        F.frmAffine.Close()
+    End Sub
+
+    <Fact>
+    Public Sub PixelDrawing_CtrlZUndoesTheLastPixel()
+        Dim p As frmPicShow = Open(20, 20)
+        p.PixelGetSetToolStripMenuItem.PerformClick()  ' opens in Draw / Point with pen 1 black
+        Click(p, 5, 6)
+        Assert.Equal(Color.Black.ToArgb(), Px(p, 5, 6).ToArgb())
+        Key(p, Keys.Control Or Keys.Z)
+        Assert.Equal(Col(5, 6).ToArgb(), Px(p, 5, 6).ToArgb())
+        Assert.Equal(Col(5, 6).ToArgb(), CType(p.pb1.Image, Bitmap).GetPixel(5, 6).ToArgb())
+        F.frmPixelGetSet.Close()
+    End Sub
+
+    <Fact>
+    Public Sub PixelReadout_MainWindowShowsPositionAndColourUnderTheMouse()
+        Dim p As frmPicShow = Open(30, 20)
+        p.Zoom2ToolStripMenuItem.PerformClick()
+        Fire(p.pb1, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 7, 9, 0))
+        Assert.Matches("^\(\s*3,\s*4\)->\(255,", F.frmImrMain.lblpixcoordcol.Text)
+        Assert.Equal(Col(3, 4).ToArgb(), F.frmImrMain.lblpixcolcol.BackColor.ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub SameDisplayArea_FollowsAWindowThatHasItsOwnZoomAndCentre()
+        Dim a As frmPicShow = Open(300, 200, "a")
+        Dim b As frmPicShow = Open(300, 200, "b")
+        Fire(b.pb1, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 10, 10, 0))
+        b.Zoom2ToolStripMenuItem.PerformClick()
+        Fire(a.pb1, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 150, 100, 0))
+        a.Zoom4ToolStripMenuItem.PerformClick()
+        a.DispPosToolStripMenuItem.PerformClick()
+        Application.DoEvents()
+        Assert.Equal(4, b.pb1disp_zoom)
+        Assert.Equal(a.pb1Left, b.pb1Left) : Assert.Equal(a.pb1Top, b.pb1Top)
+    End Sub
+
+    <Fact>
+    Public Sub Open_APalettedPngShowsItsColours()
+        Dim fn As String = IO.Path.Combine(dir, "pal.png")
+        Using b As New Bitmap(4, 3, Imaging.PixelFormat.Format8bppIndexed)
+            Dim pal As Imaging.ColorPalette = b.Palette
+            pal.Entries(0) = Color.FromArgb(255, 10, 200, 30)
+            b.Palette = pal
+            b.Save(fn, Imaging.ImageFormat.Png)
+        End Using
+        Dim id As Integer = picshowNewandRGB(fn, 4, 3, 5)
+        Assert.True(id >= 0)
+        Assert.Equal(Color.FromArgb(255, 10, 200, 30).ToArgb(), Px(PicshowNew(id), 3, 2).ToArgb())
+    End Sub
+
 End Class
