@@ -8,6 +8,7 @@ Imports priviria
 ''' red blocks, A at (2..5, 2..5) and B at (12..15, 2..5).
 ''' </summary>
 Public Class DialogsTests
+    Inherits UiTest
     Implements IDisposable
 
     Private ReadOnly pv As frmPicShow

@@ -10,6 +10,7 @@ Imports priviria
 ''' in imrDLLcallModule.
 ''' </summary>
 Public Class EngineTests
+    Inherits UiTest
 
     Private Shared Function buf(ByVal n As Integer, Optional ByVal v As Byte = 0) As ARGBBUF
         Dim c As ARGBBUF

@@ -7,6 +7,7 @@ Imports priviria
 ''' The forms are shown (modeless), because a button clicks only when it can be selected.
 ''' </summary>
 Public Class FormsTests
+    Inherits UiTest
 
     Private Shared Sub click(ByVal f As Form, ByVal btnName As String)
         CType(f.Controls(btnName), Button).PerformClick()

@@ -5,6 +5,7 @@ Imports priviria
 
 ''' <summary>Help → Manual (frmImrBrowser keyword search) and Help → About (frmAboutImr).</summary>
 Public Class HelpTests
+    Inherits UiTest
 
     Private Shared ReadOnly outDir As String = IO.Path.GetDirectoryName(GetType(frmImrBrowser).Assembly.Location)
 

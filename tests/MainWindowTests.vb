@@ -8,13 +8,19 @@ Imports System.Reflection
 ''' imrinit leaves the form (without its start dialogs) and closes every image window after.
 ''' </summary>
 Public Class MainWindowTests
+    Inherits UiTest
     Implements IDisposable
 
-    Private Shared ReadOnly M As frmImrMain = priviria.My.MyProject.Forms.frmImrMain
+    Private Shared ReadOnly Property M As frmImrMain
+        Get
+            Return priviria.My.MyProject.Forms.frmImrMain
+        End Get
+    End Property
     Private ReadOnly dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "imrmain" & Guid.NewGuid().ToString("N").Substring(0, 8))
 
     Public Sub New()
         IO.Directory.CreateDirectory(dir)
+        M.Timer1.Enabled = False                                  ' running only when a start test showed the window
         cultureCur = "en-US"
         NoSaveFileDialog = 1
         lic_term_date = 315 : cur_date = Today.ToOADate     ' the refusing engine's term: expired
@@ -31,6 +37,7 @@ Public Class MainWindowTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        frmRectSetting_picmemid = -1
         For i As Integer = 0 To PICSHOWMAX
             If PicshowNew(i) IsNot Nothing Then PicshowNew(i).Close() : PicshowNew(i).Dispose()
             PicshowNew(i) = Nothing : PicshowNewLoaded(i) = 0 : Picmemid2Picnum(i) = -1
@@ -396,6 +403,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub ScreenCapture_WithoutAClipboardImageMakesNoWindow()
         M.tbImInFN.Text = MakeImage("a.png")
+        Clipboard.Clear()                                       ' no image left by another test
         ' The capture routine of Tools > Screen Capture (its menu handler shows the unshown window).
         Assert.Equal(-1, CInt(Run("PrtScDisp")))              ' Mono's clipboard gives no image here
         Assert.Empty(OpenIds())

@@ -1,5 +1,6 @@
 ''' <summary>The picture-slot bookkeeping, the licence term check and the file codes of imrModule.</summary>
 Public Class ModuleTests
+    Inherits UiTest
     Private Shared Sub FreeAllSlots()
         For i As Integer = 0 To PICSHOWMAX
             Picmemid2Picnum(i) = -1

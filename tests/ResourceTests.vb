@@ -7,6 +7,7 @@ Imports System.Threading
 ''' under the invariant culture that the program sets for Japanese.
 ''' </summary>
 Public Class ResourceTests
+    Inherits UiTest
 
     <Theory>
     <InlineData("en-US", "Rotate", "Create", "Cancel", "Find", "Japanese")>

@@ -7,8 +7,13 @@ Imports System.Threading
 ''' defaults and the agreement) against the refusing engine stand-in.
 ''' </summary>
 Public Class StartTests
+    Inherits UiTest
     Private Shared ReadOnly S As Global.priviria.My.MySettings = Global.priviria.My.MySettings.Default
-    Private Shared ReadOnly About As frmAboutImr = priviria.My.MyProject.Forms.frmAboutImr
+    Private Shared ReadOnly Property About As frmAboutImr
+        Get
+            Return priviria.My.MyProject.Forms.frmAboutImr
+        End Get
+    End Property
 
     ''' <summary>Shows f while message boxes are answered with No/OK and About with aboutButton.</summary>
     Private Shared Function Starting(ByVal f As Form, ByVal aboutButton As String) As List(Of String)

@@ -32,3 +32,19 @@ Friend Module TestUi
         Return seen
     End Function
 End Module
+
+''' <summary>
+''' The base of the test classes: an exception in an event handler (a form's Load, a timer tick)
+''' goes to the console instead of Mono's modal exception dialog, which nothing would answer, and
+''' each test starts with no tool dialog bound to an image window, as the program starts.
+''' </summary>
+Public MustInherit Class UiTest
+    Shared Sub New()
+        AddHandler Application.ThreadException, Sub(s, e) Console.WriteLine("UI exception: " & e.Exception.ToString())
+    End Sub
+
+    Protected Sub New()
+        frmPixelGetSet_picmemid = -1 : frmTranspCol_picmemid = -1 : frmRectSetting_picmemid = -1
+        frmAffine_picmemid = -1 : RefreshPBatTimer_picmemid = -1
+    End Sub
+End Class

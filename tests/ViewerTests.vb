@@ -8,6 +8,7 @@ Imports priviria
 ''' window made by picshowNewandRGB from a small generated PNG.
 ''' </summary>
 Public Class ViewerTests
+    Inherits UiTest
     Implements IDisposable
 
     Private ReadOnly dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "viewertests")
@@ -343,7 +344,10 @@ Public Class ViewerTests
     <Fact>
     Public Sub PixelDrawing_CtrlZUndoesTheLastPixel()
         Dim p As frmPicShow = Open(20, 20)
-        p.PixelGetSetToolStripMenuItem.PerformClick()  ' opens in Draw / Point with pen 1 black
+        p.PixelGetSetToolStripMenuItem.PerformClick()  ' opens in Draw / Point with pen 1
+        With F.frmPixelGetSet
+            .nudRed1.Value = 0 : .nudGreen1.Value = 0 : .nudBlue1.Value = 0 : .nudAlpha1.Value = 255
+        End With
         Click(p, 5, 6)
         Assert.Equal(Color.Black.ToArgb(), Px(p, 5, 6).ToArgb())
         Key(p, Keys.Control Or Keys.Z)
