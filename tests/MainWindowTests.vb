@@ -57,28 +57,6 @@ Public Class MainWindowTests
         Run(b.Name & "_Click", b, EventArgs.Empty)
     End Sub
 
-    ''' <summary>Runs action; each visible form named formName is answered with its button btnName.</summary>
-    Private Shared Function Clicking(ByVal formName As String, ByVal btnName As String, ByVal action As Action) As Integer
-        Dim n As Integer
-        Dim t As New Timer With {.Interval = 40}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms
-                                   If f.Name = formName AndAlso f.Visible Then
-                                       n += 1
-                                       CType(f.Controls.Find(btnName, True)(0), Button).PerformClick()
-                                       Exit For
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            action()
-        Finally
-            t.Stop() : t.Dispose()
-        End Try
-        Return n
-    End Function
-
     ''' <summary>A w x h picture file: red left half, blue right half, a green pixel at (1, 1).</summary>
     Private Function MakeImage(ByVal name As String, Optional ByVal w As Integer = 120, Optional ByVal h As Integer = 80) As String
         Dim fn As String = IO.Path.Combine(dir, name)
@@ -278,7 +256,7 @@ Public Class MainWindowTests
         Dim id As Integer = OpenIds()(0)
         curImdisp.picmemid_act = id
         Dim menu As ToolStripMenuItem = CType(M.SaveImageToolStripMenuItem.DropDownItems(item & "SaveToolStripMenuItem"), ToolStripMenuItem)
-        Clicking("frmImQuality", "btnOK", Sub() menu.PerformClick())
+        TestUi.Clicking(Of frmImQuality)("btnOK", Sub() menu.PerformClick())
         Dim fn As String = IO.Path.Combine(dir, "a" & ext)
         Assert.Equal(If(ext = ".ico", New Size(32, 32), New Size(40, 30)), Size(fn))   ' an icon is square
         If ext <> ".jpg" And ext <> ".gif" And ext <> ".ico" Then
@@ -307,7 +285,7 @@ Public Class MainWindowTests
                            End Sub
         t.Start()
         Try
-            Clicking("frmImQuality", "btnOK", Sub() framing.PerformClick())
+            TestUi.Clicking(Of frmImQuality)("btnOK", Sub() framing.PerformClick())
         Finally
             t.Stop() : t.Dispose()
         End Try
@@ -339,7 +317,7 @@ Public Class MainWindowTests
         Assert.Empty(OpenIds())
         Dim seen As List(Of String) = Nothing
         ' Ask each time asks again per file (Save_Image's overwrite question, answered OK).
-        Assert.Equal(1, Clicking("frmDDSameFN", answer, Sub() seen = Drop("a.png", "b.png")))
+        Assert.Equal(1, TestUi.Clicking(Of frmDDSameFN)(answer, Sub() seen = Drop("a.png", "b.png")))
         Assert.Equal(rewritten, outs.Count(Function(o) IO.File.GetLastWriteTime(o).Year > 2001))
         Assert.Equal(prompts, seen.Count + 1)
         If answer = "btnProcEnd" Then Assert.StartsWith(vbNewLine & "The process stopped", seen(0))
@@ -356,7 +334,7 @@ Public Class MainWindowTests
                                If priviria.My.MyProject.Forms.frmDDSameFN.Visible Then Click(M.btnStopDragDropProc)
                            End Sub
         t.Start()
-        Clicking("frmDDSameFN", "btnOverWriteYes", Sub() seen = Drop("a.png", "b.png"))
+        TestUi.Clicking(Of frmDDSameFN)("btnOverWriteYes", Sub() seen = Drop("a.png", "b.png"))
         t.Stop() : t.Dispose()
         Assert.Contains(" a.png", Assert.Single(seen))
         Assert.Contains(" b.png", seen(0))

@@ -9,24 +9,12 @@ Imports System.Threading
 Public Class StartTests
     Inherits UiTest
     Private Shared ReadOnly S As Global.priviria.My.MySettings = Global.priviria.My.MySettings.Default
-    Private Shared ReadOnly Property About As frmAboutImr
-        Get
-            Return priviria.My.MyProject.Forms.frmAboutImr
-        End Get
-    End Property
 
     ''' <summary>Shows f while message boxes are answered with No/OK and About with aboutButton.</summary>
     Private Shared Function Starting(ByVal f As Form, ByVal aboutButton As String) As List(Of String)
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 30}
-        AddHandler t.Tick, Sub()
-                               If About.Visible Then CType(About.Controls.Find(aboutButton, True)(0), Button).PerformClick()
-                           End Sub
-        t.Start()
-        Try
-            Return TestUi.Answering("Cancel_Button", Sub() f.Show())
-        Finally
-            t.Stop()
-        End Try
+        Dim shown As List(Of String) = Nothing
+        TestUi.Clicking(Of frmAboutImr)(aboutButton, Sub() shown = TestUi.Answering("Cancel_Button", Sub() f.Show()))
+        Return shown
     End Function
 
     Private Shared Sub Quit(ByVal f As Form)

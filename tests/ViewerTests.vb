@@ -65,33 +65,12 @@ Public Class ViewerTests
         Fire(p, "OnKeyDown", New KeyEventArgs(k))
     End Sub
 
-    ''' <summary>Runs action; the first visible T that opens gets setup, then its button btn is clicked.</summary>
-    Private Shared Sub Answer(Of T As Form)(ByVal btn As String, ByVal setup As Action(Of T), ByVal action As Action)
-        Dim tm As New Timer With {.Interval = 30}
-        AddHandler tm.Tick, Sub()
-                                For Each f As Form In Application.OpenForms
-                                    If TypeOf f Is T AndAlso f.Visible Then
-                                        tm.Stop()
-                                        If setup IsNot Nothing Then setup(CType(f, T))
-                                        CType(f.Controls.Find(btn, True)(0), Button).PerformClick()
-                                        Exit For
-                                    End If
-                                Next
-                            End Sub
-        tm.Start()
-        Try
-            action()
-        Finally
-            tm.Stop() : tm.Dispose()
-        End Try
-    End Sub
-
     ''' <summary>frmRectSetting answered with the rectangle x, y, w, h.</summary>
     Private Shared Sub WithRect(ByVal x As Integer, ByVal y As Integer, ByVal w As Integer, ByVal h As Integer, ByVal action As Action)
-        Answer(Of frmRectSetting)("Button1", Sub(f)
-                                                 f.TextBox1.Text = x : f.TextBox2.Text = y
-                                                 f.TextBox3.Text = w : f.TextBox4.Text = h
-                                             End Sub, action)
+        TestUi.Clicking(Of frmRectSetting)("Button1", action, Sub(f)
+                                                          f.TextBox1.Text = x : f.TextBox2.Text = y
+                                                          f.TextBox3.Text = w : f.TextBox4.Text = h
+                                                      End Sub)
     End Sub
 
     <Fact>
@@ -193,7 +172,7 @@ Public Class ViewerTests
         Dim fn As String = IO.Path.Combine(dir, "sv" & fmt & "." & LCase(If(fmt = "JPG", "jpg", fmt)))
         If fmt = "TIF" Then fn = IO.Path.Combine(dir, "svTIF.tif")
         IO.File.Delete(fn)
-        Answer(Of frmImQuality)("btnOK", Nothing, Sub() item.PerformClick())
+        TestUi.Clicking(Of frmImQuality)("btnOK", Sub() item.PerformClick())
         Using b As New Bitmap(fn)
             Assert.Equal(New Size(40, 30), b.Size)
             Dim c As Color = b.GetPixel(20, 10)
