@@ -69,6 +69,7 @@ Partial Class frmImrBrowser
         Me.tstbSearch.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right
         Me.tstbSearch.Name = "tstbSearch"
         resources.ApplyResources(Me.tstbSearch, "tstbSearch")
+        Me.tstbSearch.TextBox.MinimumSize = New System.Drawing.Size(Me.tstbSearch.Width, 0)
         '
         'ToolStripSeparator2
         '

@@ -16,6 +16,7 @@ Public Class HelpTests
         Dim f As New frmImrBrowser
         Dim seen As List(Of String) = TestUi.Answering("OK_Button", Sub()
                                                                           f.Show()
+                                                                          Assert.True(f.tstbSearch.Width >= 100)   ' wide enough to type in
                                                                           f.tstbSearch.Text = keyword
                                                                           f.tsbFind.PerformClick()
                                                                       End Sub)
