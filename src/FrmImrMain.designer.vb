@@ -348,12 +348,12 @@ Partial Class frmImrMain
         '
         'combDragDropOutFNExt
         '
-        Me.combDragDropOutFNExt.DataBindings.Add(New System.Windows.Forms.Binding("Name", My.MySettings.Default, "encTypeText", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
+        Me.combDragDropOutFNExt.DataBindings.Add(New System.Windows.Forms.Binding("Text", My.MySettings.Default, "encTypeText", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
         Me.combDragDropOutFNExt.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.combDragDropOutFNExt.FormattingEnabled = True
         Me.combDragDropOutFNExt.Items.AddRange(New Object() {resources.GetString("combDragDropOutFNExt.Items"), resources.GetString("combDragDropOutFNExt.Items1"), resources.GetString("combDragDropOutFNExt.Items2"), resources.GetString("combDragDropOutFNExt.Items3"), resources.GetString("combDragDropOutFNExt.Items4"), resources.GetString("combDragDropOutFNExt.Items5"), resources.GetString("combDragDropOutFNExt.Items6")})
         resources.ApplyResources(Me.combDragDropOutFNExt, "combDragDropOutFNExt")
-        Me.combDragDropOutFNExt.Name = My.MySettings.Default.encTypeText
+        Me.combDragDropOutFNExt.Name = "combDragDropOutFNExt"
         '
         'lblImFormat
         '

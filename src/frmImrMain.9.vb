@@ -498,6 +498,7 @@ Partial Public Class frmImrMain
 #Region " Graphic File Format Setting "
 
     Private Sub combDragDropOutFNExt_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles combDragDropOutFNExt.SelectedIndexChanged
+        My.Settings.encTypeText = combDragDropOutFNExt.Text   ' Mono's ComboBox raises no TextChanged for its binding
         Call Me.setDDImFormatControl()
     End Sub
 

@@ -308,6 +308,7 @@ Public Class MainWindowTests
         MakeImage("a.png") : MakeImage("b.png")
         M.cbImInDisp.Checked = False : M.cbImOutDisp.Checked = False : M.cbImOutSave.Checked = True
         M.gbDropProc.Controls.OfType(Of ComboBox)().Single().Text = "TIF"    ' the output format
+        Assert.Equal("TIF", priviria.My.MySettings.Default.encTypeText)      ' remembered for the next start
         Assert.Empty(Drop("b.png", "a.png"))
         Dim outs() As String = {IO.Path.Combine(dir, "aOL1cE3n.tif"), IO.Path.Combine(dir, "bOL1cE3n.tif")}
         For Each o As String In outs

@@ -28,6 +28,7 @@ Public Class StartTests
     Public Sub StartReachesTheMainWindowInExpiredModeWithTheRefusingEngine()
         cultureCur = "en-US"
         S.LicAgreeFlag = True
+        S.encTypeText = "PNG"   ' the batch format chosen before
         Dim f As New frmImrMain
         Dim shown As List(Of String) = Starting(f, "OKButton")
         Try
@@ -39,6 +40,7 @@ Public Class StartTests
             Assert.False(f.WhiteBalanceToolStripMenuItem.Enabled)
             Assert.False(f.IcoSaveToolStripMenuItem.Enabled)
             Assert.Equal(frmImrMain.IPTYPE.OUTLINE, f.imProcType)
+            Assert.Equal("PNG", f.Controls.Find("combDragDropOutFNExt", True)(0).Text)
         Finally
             Quit(f)
         End Try

@@ -78,7 +78,7 @@ Namespace My
         
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("combDragDropOutFNExt")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("JPG")>  _
         Public Property encTypeText() As String
             Get
                 Return CType(Me("encTypeText"),String)
