@@ -5,6 +5,14 @@ Imports System.Globalization
 Public Class frmImrJporEn
     '閉じるボタンを無効とする
     Public closefrmImrJporEnflag As Boolean
+    Private loadedOnce As Boolean
+
+    ''' <summary>Mono raises Load again each time ShowInTaskbar rebuilds the window; as on .NET, it runs once.</summary>
+    Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        If loadedOnce Then Exit Sub
+        loadedOnce = True
+        MyBase.OnLoad(e)
+    End Sub
 
     Private Sub frmImrJporEn_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'The present culture selected as default of CPU

@@ -8,6 +8,15 @@ Partial Public Class frmImrMain
         End If
     End Sub
 
+    Private loadedOnce As Boolean
+
+    ''' <summary>Mono raises Load again each time ShowInTaskbar rebuilds the window (the screen capture); as on .NET, it runs once.</summary>
+    Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        If loadedOnce Then Exit Sub
+        loadedOnce = True
+        MyBase.OnLoad(e)
+    End Sub
+
     Private Sub frmImrMain_Load(ByVal sender As System.Object, ByVal _
        e As System.EventArgs) Handles MyBase.Load
         ' Relative path, so both marker files are looked up in the current working directory, not

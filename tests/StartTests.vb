@@ -69,6 +69,52 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub ScreenCaptureKeepsTheMainWindowAndDoesNotStartAgain()
+        cultureCur = "en-US"
+        S.LicAgreeFlag = True
+        Dim f As New frmImrMain
+        Starting(f, "OKButton")
+        Try
+            f.FileCopyCToolStripMenuItem.PerformClick()
+            f.tbImInFN.Text = IO.Path.Combine(IO.Path.GetTempPath(), "kept.png")
+            Clipboard.Clear()
+            Dim shown As List(Of String) = TestUi.Answering("Cancel_Button", Sub() f.ScreenCaptureToolStripMenuItem.PerformClick())
+            Assert.Empty(shown)                                 ' no start dialogs again
+            Assert.True(f.Visible)
+            Assert.Equal(frmImrMain.IPTYPE.FILECOPY, f.imProcType)
+            Assert.Equal(IO.Path.Combine(IO.Path.GetTempPath(), "kept.png"), f.tbImInFN.Text)
+        Finally
+            Quit(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LanguageSwitchAnsweredNoAsksAgainOnTheNextTry()
+        Dim ui As CultureInfo = Thread.CurrentThread.CurrentUICulture, cc As CultureInfo = Thread.CurrentThread.CurrentCulture
+        S.LicAgreeFlag = True
+        S.culture = "en-US"
+        Dim j As frmImrJporEn = priviria.My.MyProject.Forms.frmImrJporEn
+        Starting(j, "OKButton")
+        Dim main As frmImrMain = priviria.My.MyProject.Forms.frmImrMain
+        Try
+            For Each attempt As Integer In {1, 2}
+                main.LanguagesToolStripMenuItem.PerformClick()
+                j.RadioButtonJP.Checked = True
+                Dim asked As List(Of String) = TestUi.Answering("Cancel_Button", Sub() j.ButtonSetting.PerformClick())   ' No
+                Assert.StartsWith("To change language", Assert.Single(asked))
+                Assert.Equal("en-US", cultureCur)                ' still running in English
+                Assert.False(j.Visible)
+            Next
+        Finally
+            Quit(main)
+            j.closefrmImrJporEnflag = True
+            j.Close()
+            Thread.CurrentThread.CurrentUICulture = ui : Thread.CurrentThread.CurrentCulture = cc
+            cultureCur = "en-US" : S.culture = ""
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LanguageSettingPicksTheCulture()
         Dim ui As CultureInfo = Thread.CurrentThread.CurrentUICulture, cc As CultureInfo = Thread.CurrentThread.CurrentCulture
         S.LicAgreeFlag = True
