@@ -365,6 +365,8 @@ Public Module imrModule
             Using src As New Bitmap(fn.Replace("\", "/")), im As New Bitmap(src.Width, src.Height, Imaging.PixelFormat.Format32bppArgb)
                 w = src.Width : h = src.Height
                 wdpi = src.HorizontalResolution : hdpi = src.VerticalResolution
+                ' libgdiplus reads 0 dpi from a file without a resolution; it is 96, as in the image window.
+                If wdpi <= 0 Or hdpi <= 0 Then wdpi = 96 : hdpi = 96
                 Using g As Graphics = Graphics.FromImage(im)
                     g.DrawImage(src, 0, 0, w, h)
                 End Using

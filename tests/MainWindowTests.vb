@@ -325,6 +325,16 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub Batch_FilesWithoutAResolutionAreProcessed()
+        MakeImage("a.bmp") : MakeImage("b.jpg")                 ' libgdiplus writes both without a resolution
+        M.cbImInDisp.Checked = False : M.cbImOutDisp.Checked = False : M.cbImOutSave.Checked = True
+        M.gbDropProc.Controls.OfType(Of ComboBox)().Single().Text = "PNG"
+        Assert.Empty(Drop("a.bmp", "b.jpg"))
+        Assert.Equal(New Size(120, 80), Size(IO.Path.Combine(dir, "aOL1cE3n.png")))
+        Assert.Equal(New Size(120, 80), Size(IO.Path.Combine(dir, "bOL1cE3n.png")))
+    End Sub
+
+    <Fact>
     Public Sub Batch_StopButtonEndsTheRunAndListsTheRest()
         MakeImage("a.png") : MakeImage("b.png")
         M.cbImInDisp.Checked = False : M.cbImOutDisp.Checked = False : M.cbImOutSave.Checked = True
