@@ -264,6 +264,7 @@ Partial Public Class frmPicShow
         If curImdisp.picmemid_act = picmemid Then
             curImdisp.picmemid_act = -1
         End If
+        If RefreshPBatTimer_picmemid = picmemid Then RefreshPBatTimer_picmemid = -1
 
         If PixvalnewON Then
             PixvalNew(picmemid).TerminatePixValNew()

@@ -816,6 +816,9 @@ Partial Public Class frmPicShow
             Call getzoomLT(zoom_old, zoom_new, xpb1RightMdowninPanel1, _
                          ypb1RightMdowninPanel1, Panel1.Width, Panel1.Height, _
                          Wimorg, Himorg, pb1Left, pb1Top)
+            ' Snapped to whole image pixels, as pb1_MouseUp does, so the readout names the pixel drawn.
+            pb1Left = -xim2zoom(ximfromzoom(-pb1Left))
+            pb1Top = -yim2zoom(yimfromzoom(-pb1Top))
         End If
         'pb1zm変更によるpb2の初期化は必要なし。
 

@@ -143,6 +143,8 @@ Partial Public Class frmPicShow
 		
 		pb2(pb2id).Visible = False
 		pb2(pb2id).Image.Dispose()
+		' A copy of this overlay is gone with it, so Paste then does nothing, as with no copy.
+		If picmemid = picmemidCopy And pb2id = picpb2idCopy Then picmemidCopy = -1
 		
 		zorder_tmp = pb2ZorderfromPb2id(pb2id)
 		

@@ -92,11 +92,12 @@ Public Class ViewerTests
             Assert.Equal(zooms(i), p.pb1disp_zoom)
         Next
         Assert.Equal(p.metext, p.Text)
-        ' Right click at panel point (100, 80), then x4: image point (100, 80) goes to the panel centre.
+        ' Right click at panel point (100, 80), then x4: image point (100, 80) goes to the panel
+        ' centre, the offset snapped to a whole image pixel.
         Fire(p.pb1, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 100, 80, 0))
         p.Zoom4ToolStripMenuItem.PerformClick()
-        Assert.Equal((p.Panel1.Width - 1) \ 2 - 400, p.pb1Left)
-        Assert.Equal((p.Panel1.Height - 1) \ 2 - 320, p.pb1Top)
+        Assert.Equal(-((400 - (p.Panel1.Width - 1) \ 2) \ 4) * 4, p.pb1Left)
+        Assert.Equal(-((320 - (p.Panel1.Height - 1) \ 2) \ 4) * 4, p.pb1Top)
     End Sub
 
     <Fact>
@@ -267,6 +268,29 @@ Public Class ViewerTests
     End Sub
 
     <Fact>
+    Public Sub CopyPaste_AfterTheCopiedOverlayIsDeletedPastesNothing()
+        Dim p As frmPicShow = Open(40, 30)
+        Dim q As frmPicShow = Open(10, 10, "q")
+        q.ImCopyPb1ImageToolStripMenuItem.PerformClick()
+        p.imPasteToolStripMenuItem.PerformClick()
+        p.pb2id_curMDown = p.pb2Zorder2pb2id(1)
+        p.ImCopyPb2ToolStripMenuItem.PerformClick()
+        TestUi.Answering("OK_Button", Sub() p.DeletePb2ToolStripMenuItem.PerformClick())
+        p.imPasteToolStripMenuItem.PerformClick()
+        Assert.Equal(1, p.pb2Zordernum)
+        p.pb1.Refresh()                                 ' still paints
+        Assert.Equal(Col(8, 4).ToArgb(), CType(p.pb1.Image, Bitmap).GetPixel(8, 4).ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub Close_RightAfterAnEditThrowsNothingOnTheNextTick()
+        Dim p As frmPicShow = Open(40, 30)
+        p.Zoom2ToolStripMenuItem.PerformClick()         ' asks the main window's timer to refresh it
+        p.Close()
+        GetType(frmImrMain).GetMethod("Timer1_Tick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F.frmImrMain, New Object() {Nothing, EventArgs.Empty})
+    End Sub
+
+    <Fact>
     Public Sub FixOverlay_WritesItIntoTheImageAndCtrlXUndoes()
         Dim p As frmPicShow = Open(40, 30)
         Dim q As frmPicShow = Open(10, 10, "q")
@@ -342,6 +366,17 @@ Public Class ViewerTests
         Fire(p.pb1, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 7, 9, 0))
         Assert.Matches("^\(\s*3,\s*4\)->\(255,", F.frmImrMain.lblpixcoordcol.Text)
         Assert.Equal(Col(3, 4).ToArgb(), F.frmImrMain.lblpixcolcol.BackColor.ToArgb())
+    End Sub
+
+    <Fact>
+    Public Sub PixelReadout_AfterAZoomNamesThePixelDrawnUnderTheMouse()
+        Dim p As frmPicShow = Open(300, 200)
+        Fire(p.pb1, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 101, 67, 0))
+        p.Zoom4ToolStripMenuItem.PerformClick()
+        For x As Integer = 0 To 3                       ' pb1_Paint draws from column -pb1Left \ 4
+            Fire(p.pb1, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, x, 0, 0))
+            Assert.Matches("^\(\s*" & (-p.pb1Left \ 4) & ",\s*" & (-p.pb1Top \ 4) & "\)", F.frmImrMain.lblpixcoordcol.Text)
+        Next
     End Sub
 
     <Fact>
