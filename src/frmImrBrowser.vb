@@ -351,6 +351,7 @@ Public Class frmImrBrowser
                     WebBrowser1.Refresh()
                     Application.DoEvents()
                     System.Threading.Thread.Sleep(1000)
+                    If WebBrowser1.Url Is Nothing Then Exit For ' no page loaded (no HTML engine)
                     If WebBrowser1.Url.LocalPath = manTemp Then Exit For
                     WebBrowser1.Navigate(manTemp + "#" + mantemp_url)
                 Next i

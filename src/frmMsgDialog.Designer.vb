@@ -39,6 +39,8 @@ Partial Class frmMsgDialog
         'Label1
         '
         Me.Label1.AutoEllipsis = True
+        ' GDI+ text on Mono: it measures the message as tall as it draws it, so no last line is dropped.
+        Me.Label1.UseCompatibleTextRendering = True
         resources.ApplyResources(Me.Label1, "Label1")
         Me.Label1.Name = "Label1"
         '

@@ -29,10 +29,8 @@ Public Class HelpTests
     <Fact>
     Public Sub ManualSearch_JapaneseKeyword_WritesCopyWithAnchorsAndRemovesItOnClose()
         Dim copy As String = Nothing
-        ' Mono's WebBrowser has no engine, so the program may report its failed navigation; the
-        ' keyword itself must not be reported missing.
-        Dim seen As List(Of String) = search("ja-JP", "画像ウィンドウ", copy)
-        Assert.DoesNotContain(seen, Function(p) p.Contains("見つかりません"))
+        ' A found keyword shows no message, though Mono's WebBrowser (no HTML engine) loads no page.
+        Assert.Empty(search("ja-JP", "画像ウィンドウ", copy))
         Assert.NotNull(copy)
         ' The first match is link text, so its anchor goes before the link.
         Assert.Contains("<a name=""imrINDEX1x1""></a><a href=""#view"">画像ウィンドウ", copy)

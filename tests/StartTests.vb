@@ -1,5 +1,7 @@
 Imports System.Collections.Generic
 Imports System.Globalization
+Imports System.Linq
+Imports System.Reflection
 Imports System.Threading
 
 ''' <summary>
@@ -112,6 +114,26 @@ Public Class StartTests
             Thread.CurrentThread.CurrentUICulture = ui : Thread.CurrentThread.CurrentCulture = cc
             cultureCur = "en-US" : S.culture = ""
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub FileCheckQuestion_JapaneseLabelShowsItsLastLine()
+        cultureCur = "ja-JP"
+        DirProgram = IO.Path.GetDirectoryName(GetType(frmImrMain).Assembly.Location)   ' no Interop.Shell32.dll there
+        Dim inkRows As Integer = -1
+        TestUi.Answering(Of frmMsgDialog)(Sub(d)
+                                              With d.Label1
+                                                  Using b As New Bitmap(.Width, .Height)
+                                                      .DrawToBitmap(b, New Rectangle(0, 0, .Width, .Height))
+                                                      ' the last line, the question, is the lowest text
+                                                      inkRows = Enumerable.Range(.Height - 16, 16).Count(Function(y) Enumerable.Range(0, .Width).Any(Function(x) b.GetPixel(x, y).GetBrightness() < 0.5))
+                                                  End Using
+                                              End With
+                                              d.Cancel_Button.PerformClick()
+                                          End Sub,
+                                          Sub() GetType(frmImrMain).GetMethod("imrfilecheck", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(priviria.My.MyProject.Forms.frmImrMain, New Object() {DirProgram}))
+        cultureCur = "en-US"
+        Assert.True(inkRows > 3)
     End Sub
 
     <Fact>

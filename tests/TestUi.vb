@@ -63,6 +63,7 @@ End Module
 ''' </summary>
 Public MustInherit Class UiTest
     Shared Sub New()
+        Application.SetCompatibleTextRenderingDefault(False)    ' as the program's start does
         AddHandler Application.ThreadException, Sub(s, e) Console.WriteLine("UI exception: " & e.Exception.ToString())
     End Sub
 
