@@ -823,6 +823,8 @@ Partial Public Class frmPicShow
         'pb1zm変更によるpb2の初期化は必要なし。
 
         WHformaxSet(wzoom, hzoom)
+        ' The Pixel Values frame is worked out again once the new pan and size are set.
+        If PixvalnewON Then getxywhdispForPixVal()
 
         '--MDI親画面のタイトル表示---------------------------------------
         If pb1disp_zoom = 1 Then

@@ -154,6 +154,19 @@ Public Class ViewerTests
         pv.Close()
     End Sub
 
+    <Fact>
+    Public Sub PixelValues_FrameLabelNamesTheAreaShownAfterAZoom()
+        Dim p As frmPicShow = Open(256, 256)
+        p.ShowPixValToolStripMenuItem.PerformClick()
+        Fire(p.pb1, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 120, 70, 0))
+        p.Zoom4ToolStripMenuItem.PerformClick()
+        Dim w As Integer = (Math.Min(p.pb1Width, p.Panel1.Width) + 3) \ 4
+        Dim h As Integer = (Math.Min(p.pb1Height, p.Panel1.Height) + 3) \ 4
+        Assert.Equal("Upper Left:" & (-p.pb1Left \ 4) & "," & (-p.pb1Top \ 4) & " Size:" & w & "," & h,
+                     PixvalNew(p.picmemid).lblFrame.Text)
+        PixvalNew(p.picmemid).Close()
+    End Sub
+
     <Theory>
     <InlineData("BMP")>
     <InlineData("PNG")>
