@@ -77,9 +77,20 @@ Public Class frmImrJporEn
     ''' during Load can't be shown again, so both are done once it has been shown.
     ''' </summary>
     Private Sub frmImrJporEn_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
-        Me.ShowInTaskbar = False
         Me.Hide()
+        Me.ShowInTaskbar = False
     End Sub
+    ''' <summary>
+    ''' Mono creates the window that ShowInTaskbar rebuilds as shown even while the form is hidden;
+    ''' here a hidden form's window is created hidden, so nothing is left on screen.
+    ''' </summary>
+    Protected Overrides ReadOnly Property CreateParams() As CreateParams
+        Get
+            Dim cp As CreateParams = MyBase.CreateParams
+            If Not Visible Then cp.Style = cp.Style And Not &H10000000 'WS_VISIBLE
+            Return cp
+        End Get
+    End Property
     Private Sub Form1_FormClosing(ByVal sender As Object, _
     ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Unless the flag is set, closing only hides the form, so this instance and its state stay
@@ -87,8 +98,8 @@ Public Class frmImrJporEn
         If (closefrmImrJporEnflag = False) Then
             '閉じるボタンを無効とする
             e.Cancel = True
-            Me.ShowInTaskbar = False
             Me.Visible = False
+            Me.ShowInTaskbar = False
         End If
     End Sub
 
@@ -102,8 +113,8 @@ Public Class frmImrJporEn
         End If
 
         If (My.Settings.culture = cultureCur) Then
-            Me.ShowInTaskbar = False
             Me.Visible = False
+            Me.ShowInTaskbar = False
         Else
             res = myMsgBox("To change language, this software must be closed." & vbCrLf & _
                            "Will you close it?" & vbCrLf & _
@@ -117,8 +128,8 @@ Public Class frmImrJporEn
                 frmImrMain.Close()
             Else
                 necessaryToConfirmExitingThisSoftware = True
-                Me.ShowInTaskbar = False
                 Me.Visible = False
+                Me.ShowInTaskbar = False
             End If
         End If
     End Sub

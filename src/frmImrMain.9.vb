@@ -122,6 +122,12 @@ Partial Public Class frmImrMain
         Me.Opacity = loadopacitybk  ' 09/07/11
         Me.ShowInTaskbar = True
         Me.Visible = True
+        ' Mono's rebuilt window leaves each spin box's text box above its arrows: the text box is
+        ' raised, then the arrows above it, so they draw and click again.
+        For Each ud As NumericUpDown In New NumericUpDown() {nudProcLevel, nudEdgeLevel, nudSuffix, nudImQuality}
+            ud.Controls(1).BringToFront()
+            ud.Controls(1).BringToFront()
+        Next
     End Sub
 
     ' 05/01/24

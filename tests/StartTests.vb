@@ -85,13 +85,22 @@ Public Class StartTests
             Assert.True(f.Visible)
             Assert.Equal(frmImrMain.IPTYPE.FILECOPY, f.imProcType)
             Assert.Equal(IO.Path.Combine(IO.Path.GetTempPath(), "kept.png"), f.tbImInFN.Text)
+            ' On screen, once the window has painted, a spin box's arrows are above its text box again.
+            For k As Integer = 1 To 10 : Application.DoEvents() : Thread.Sleep(50) : Next
+            Dim arrows As Control = f.nudSuffix.Controls(0)
+            Using b As New Bitmap(1, 1)
+                Using g As Graphics = Graphics.FromImage(b)
+                    g.CopyFromScreen(arrows.PointToScreen(New Point(arrows.Width \ 2, arrows.Height \ 4)), Point.Empty, New Size(1, 1))
+                End Using
+                Assert.NotEqual(f.nudSuffix.BackColor.ToArgb(), b.GetPixel(0, 0).ToArgb())
+            End Using
         Finally
             Quit(f)
         End Try
     End Sub
 
     <Fact>
-    Public Sub LanguageSwitchAnsweredNoAsksAgainOnTheNextTry()
+    Public Sub LanguageSwitchAnsweredNoAsksAgainAndTheHiddenDialogLeavesNothingOnScreen()
         Dim ui As CultureInfo = Thread.CurrentThread.CurrentUICulture, cc As CultureInfo = Thread.CurrentThread.CurrentCulture
         S.LicAgreeFlag = True
         S.culture = "en-US"
@@ -99,6 +108,7 @@ Public Class StartTests
         Starting(j, "OKButton")
         Dim main As frmImrMain = priviria.My.MyProject.Forms.frmImrMain
         Try
+            Assert.False(OnScreen(j))                            ' after the start
             For Each attempt As Integer In {1, 2}
                 main.LanguagesToolStripMenuItem.PerformClick()
                 j.RadioButtonJP.Checked = True
@@ -106,7 +116,15 @@ Public Class StartTests
                 Assert.StartsWith("To change language", Assert.Single(asked))
                 Assert.Equal("en-US", cultureCur)                ' still running in English
                 Assert.False(j.Visible)
+                Assert.False(OnScreen(j))
             Next
+            main.LanguagesToolStripMenuItem.PerformClick()
+            j.Close()                                            ' its close box
+            Assert.False(OnScreen(j))
+            main.LanguagesToolStripMenuItem.PerformClick()
+            TestUi.Answering("Cancel_Button", Sub() main.Close())   ' the main window's exit, cancelled
+            Assert.False(j.Visible)
+            Assert.False(OnScreen(j))
         Finally
             Quit(main)
             j.closefrmImrJporEnflag = True
@@ -115,6 +133,12 @@ Public Class StartTests
             cultureCur = "en-US" : S.culture = ""
         End Try
     End Sub
+
+    ''' <summary>Whether Mono has the form's window mapped on the display.</summary>
+    Private Shared Function OnScreen(ByVal f As Form) As Boolean
+        Dim hwnd As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.Hwnd")
+        Return CBool(hwnd.GetProperty("Mapped").GetValue(hwnd.GetMethod("ObjectFromHandle").Invoke(Nothing, New Object() {f.Handle})))
+    End Function
 
     <Fact>
     Public Sub FileCheckQuestion_JapaneseLabelShowsItsLastLine()
