@@ -363,6 +363,8 @@ Partial Public Class frmImrMain
                 PicshowNew(picmem_out).pb1.Image = hBmp
 
                 crcb_saveON = ImSizeLimit(picmem_out, wout, hout)
+                ' A failed size limit has closed the viewer, so its code is returned in place of the id.
+                If crcb_saveON < 0 Then picmem_out = crcb_saveON
             Else
                 hBmp = DirectCast(PicshowNew(picmem_out).pb1.Image, Bitmap)
                 If cbImSizeLimit.Checked And Math.Abs(dpi) > 1.0E-10 Then
@@ -429,12 +431,16 @@ Partial Public Class frmImrMain
             Dim msg As String
             msg = e.Message
             myMsgBox(msg, MsgBoxStyle.OkOnly, APPNAME)
+            PicshowNew(picmemid).TerminatePicshowNew()
+            PicshowNew(picmemid).Close()
+            PicshowNew(picmemid) = Nothing
+            PicshowNewLoaded(picmemid) = -2
             ImSizeLimit = -65
             Exit Function
         End Try
         n = imsize_limit(cbuf(picmemid), argbBufOrg, Wimorg, Himorg, wout, hout)
-        ' On any failure after allocation, the viewer is terminated, closed and its slot set to
-        ' -2, so the caller's id no longer refers to a live viewer.
+        ' On any failure, the viewer is terminated, closed and its slot set to -2, so the caller's
+        ' id no longer refers to a live viewer.
         If n < 0 Then
             argbBufOrg.r = Nothing
             argbBufOrg.g = Nothing
@@ -474,6 +480,10 @@ Partial Public Class frmImrMain
                 Dim msg As String
                 msg = e.Message
                 myMsgBox(msg, MsgBoxStyle.OkOnly, APPNAME)
+                PicshowNew(picmemid).TerminatePicshowNew()
+                PicshowNew(picmemid).Close()
+                PicshowNew(picmemid) = Nothing
+                PicshowNewLoaded(picmemid) = -2
                 ImSizeLimit = -65
                 Exit Function
             End Try

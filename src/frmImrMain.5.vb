@@ -282,19 +282,19 @@ Partial Public Class frmImrMain
 
             Dim wretx As Integer
             wretx = picshowNewandRGB(fnin, Wim, Him, 4)
+            ' If the loader used a different slot or failed, the reserved one is released and the
+            ' loader's result is passed back.
+            If wretx = retpsn Then
+            Else
+                Picmemid2Picnum(retpsn) = -1
+                Return wretx
+            End If
             ' DPI is read from the reserved slot; the loaded bitmap is then disposed, and
             ' processing reads cbuf(picmemid).
             ImInWDpi = PicshowNew(picmemid).pb1.Image.HorizontalResolution
             ImInHDpi = PicshowNew(picmemid).pb1.Image.VerticalResolution
             PicshowNew(wretx).pb1.Image.Dispose()
             PicshowNew(wretx).pb1.Image = Nothing
-            ' If the loader used a different slot, the reserved one is released and the loader's
-            ' result is passed back.
-            If wretx = retpsn Then
-            Else
-                Picmemid2Picnum(retpsn) = -1
-                Return wretx
-            End If
         Else
             '分岐点：picnumin <> -1 (picnumin input)
             picmemid = picnum2picmemid_check(picnumin)

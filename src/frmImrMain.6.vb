@@ -64,19 +64,18 @@ Partial Public Class frmImrMain
             ' The file is loaded into the reserved slot. A status different from memidin is a
             ' failure and is passed back to the caller as is.
             statnum = picshowNewandRGB(fnin, Win, Hin, 4)
-            ' The DPI must be read here, because the displayed image is disposed on the next
-            ' lines.
-            ImInWDpi = PicshowNew(memidin).pb1.Image.HorizontalResolution
-            ImInHDpi = PicshowNew(memidin).pb1.Image.VerticalResolution
-            PicshowNew(statnum).pb1.Image.Dispose()
-            PicshowNew(statnum).pb1.Image = Nothing
-
             If statnum <> memidin Then
                 'memory error
                 Picmemid2Picnum(memidout) = -1
                 whitebalanceproccmd = statnum
                 Exit Function
             End If
+            ' The DPI must be read here, because the displayed image is disposed on the next
+            ' lines.
+            ImInWDpi = PicshowNew(memidin).pb1.Image.HorizontalResolution
+            ImInHDpi = PicshowNew(memidin).pb1.Image.VerticalResolution
+            PicshowNew(statnum).pb1.Image.Dispose()
+            PicshowNew(statnum).pb1.Image = Nothing
 
 
         Else

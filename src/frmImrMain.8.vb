@@ -271,6 +271,10 @@ Partial Public Class frmImrMain
     Private Sub FileCopyCToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileCopyCToolStripMenuItem.Click
         exit_notate_imoutfn = True
 
+        ' reset panels, as white balance hides gbProcLevel
+        gbProcLevel.Visible = True
+        gbCorrectionOrEffect.Visible = False
+        gbWhiteBalance.Visible = False
 
         If cultureCur = "ja-JP" Then
             Me.Text = APPNAME & "  Ver." & APPVER & ":  ファイルコピー"

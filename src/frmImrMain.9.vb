@@ -176,6 +176,7 @@ Partial Public Class frmImrMain
             imform = 3   '' 24Bit BMP
             Dim idx1 As Integer
             idx1 = picshowNewandRGB(screenCaptureFN, xdim, ydim, imform)
+            If idx1 < 0 Then Return idx1
             Dim pic1 As frmPicShow
             pic1 = PicshowNew(idx1)
             ' AutoSize sizes the picture box to the image. Switching back to Normal keeps that

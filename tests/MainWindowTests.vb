@@ -204,9 +204,30 @@ Public Class MainWindowTests
         Assert.Equal(2, OpenIds().Count)
     End Sub
 
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub Execute_ADamagedInputFileEndsWithAnErrorMessage(ByVal whiteBalance As Boolean)
+        lic_term_date = cur_date + 10
+        If whiteBalance Then M.WhiteBalanceToolStripMenuItem.PerformClick() Else M.imrColGainCToolStripMenuItem.PerformClick()
+        M.cbImSizeLimit.Checked = False
+        M.tbImInFN.Text = MakeImage("a.png")
+        Click(M.btnExe)
+        PicshowNew(Assert.Single(OpenIds())).Close()            ' a closed result leaves its slot to the next
+        Dim fn As String = MakeImage("b.png")
+        IO.File.WriteAllBytes(fn, IO.File.ReadAllBytes(fn).Take(40).ToArray())  ' the size is read, the data is cut off
+        M.tbImInFN.Text = fn
+        Dim seen As List(Of String) = TestUi.Answering("OK_Button", Sub() Click(M.btnExe))
+        Assert.Contains(seen, Function(s) s.EndsWith("(-65)"))
+        Assert.Empty(OpenIds())
+    End Sub
+
     <Fact>
     Public Sub Execute_FileCopyCopiesAndDeletesTheOriginalWhenAsked()
+        M.WhiteBalanceToolStripMenuItem.PerformClick()          ' White Balance hides the panel of Delete Original
         M.FileCopyCToolStripMenuItem.PerformClick()
+        Assert.True(Shown(M.gbProcLevel) And Shown(M.cbProcLevel))
+        Assert.False(Shown(M.gbWhiteBalance) Or Shown(M.gbCorrectionOrEffect))
         Dim fn As String = MakeImage("a.jpg")
         M.tbImInFN.Text = fn
         M.cbSuffix.Checked = True : M.nudSuffix.Value = 3
