@@ -595,7 +595,7 @@ Partial Public Class frmImrMain
                     OpenFileDialog1.InitialDirectory = curImdisp.lastOKpath_in
                     OpenFileDialog1.FileName = curImdisp.lastOKpath_in
                 Else
-                    OpenFileDialog1.InitialDirectory = DirProgram & "\imagingrium.jpg"
+                    OpenFileDialog1.InitialDirectory = DirProgram
                     OpenFileDialog1.FileName = "imagingrium.jpg"
                 End If
             End If

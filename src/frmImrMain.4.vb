@@ -74,6 +74,7 @@ Partial Public Class frmImrMain
         Else
             i = InStr(1, tbImFileInfo.Text, s)
             If i > 5 Then
+                tbImFileInfo.Text = Microsoft.VisualBasic.Left(tbImFileInfo.Text, i - 1)
                 i = InStrRev(tbImFileInfo.Text, " ")
                 tbImFileInfo.Text = Microsoft.VisualBasic.Left(tbImFileInfo.Text, i - 1)
             End If
@@ -192,6 +193,7 @@ Partial Public Class frmImrMain
                         If (Math.Abs(hres - dpi) > 1.0E-10 Or Math.Abs(vres - dpi) > 1.0E-10) And dpi > 0 Then
                             hBmp = CType(PicshowNew(picmem_out).pb1.Image, Bitmap)
                             hBmp.SetResolution(dpi, dpi)
+                            hres = dpi : vres = dpi
                         End If
                         ' The resampled image no longer matches the file, so it is marked shown
                         ' but not saved (1).
@@ -350,6 +352,7 @@ Partial Public Class frmImrMain
                 ' imfromargbbuf draws into pb1.Image.
                 With PicshowNew(picmem_out).pb1
                     If Not (.Image Is Nothing) Then
+                        .Image.Dispose()
                         .Image = Nothing
                     End If
                 End With
@@ -571,6 +574,10 @@ Partial Public Class frmImrMain
         If picmem_out >= 0 Then
             n = imsize_limit(cbufin, cbuf(picmem_out), w, h, wout, hout)
             If n < 0 Then
+                PicshowNew(picmem_out).TerminatePicshowNew()
+                PicshowNew(picmem_out).Close()
+                PicshowNew(picmem_out) = Nothing
+                PicshowNewLoaded(picmem_out) = -2
                 picshowNewFromMem = n
 
 
@@ -587,6 +594,10 @@ Partial Public Class frmImrMain
             End With
 
             If n < 0 Then
+                PicshowNew(picmem_out).TerminatePicshowNew()
+                PicshowNew(picmem_out).Close()
+                PicshowNew(picmem_out) = Nothing
+                PicshowNewLoaded(picmem_out) = -2
                 picshowNewFromMem = n
 
 

@@ -354,6 +354,10 @@ EP2:
                 End With
                 Dim mes = ex.Message
                 myMsgBox(mes, MsgBoxStyle.OkOnly, APPNAME)
+                PicshowNew(retpsn).TerminatePicshowNew()
+                PicshowNew(retpsn).Close()
+                PicshowNew(retpsn) = Nothing
+                PicshowNewLoaded(retpsn) = -2
                 Return -65
             End Try
 
@@ -380,12 +384,17 @@ EP2:
                 End With
                 Dim mes = ex.Message
                 myMsgBox(mes, MsgBoxStyle.OkOnly, APPNAME)
+                PicshowNew(retpsn).TerminatePicshowNew()
+                PicshowNew(retpsn).Close()
+                PicshowNew(retpsn) = Nothing
+                PicshowNewLoaded(retpsn) = -2
                 Return -65
             End Try
             'new PictureBoxの仮定
             With PicshowNew(retpsn)
                 .pb1.SizeMode = PictureBoxSizeMode.Normal
                 Dim bitbuf1 As New Bitmap(Wout, Hout)
+                If Not (.pb1.Image Is Nothing) Then .pb1.Image.Dispose()
                 .pb1.Image = bitbuf1
                 .pb1Height = Hout : .pb1Width = Wout
                 .Wimorg = Wout : .Himorg = Hout
@@ -408,6 +417,7 @@ EP2:
         Dim ret16 As Integer, bmpx As Bitmap
         ' Replaces the placeholder bitmap with a 32bpp ARGB one before the buffer is written back.
         bmpx = New Bitmap(Wout, Hout, Imaging.PixelFormat.Format32bppArgb)
+        If Not (PicshowNew(retpsn).pb1.Image Is Nothing) Then PicshowNew(retpsn).pb1.Image.Dispose()
         PicshowNew(retpsn).pb1.Image = bmpx
         ret16 = imfromargbbuf(PicshowNew(retpsn).pb1.Image, 0, 0, Wout, Hout, cbuf(retpsn), PicshowNew(retpsn).argbTranspPb1)
 

@@ -132,8 +132,8 @@ Partial Public Class frmImrMain
             sizeofbuf = Wn * Hn
             maxid = sizeofbuf - 1
             ' The old arrays are released before ReDim so that their memory can be reclaimed
-            ' before the new allocation. An allocation failure clears all four channels and
-            ' returns -65.
+            ' before the new allocation. An allocation failure clears all four channels, closes
+            ' the output window and returns -65.
             Try
                 ibufin.r = Nothing
                 ibufin.g = Nothing
@@ -153,6 +153,12 @@ Partial Public Class frmImrMain
                 End With
                 msgstr = ex.Message
                 myMsgBox(msgstr, MsgBoxStyle.OkOnly, APPNAME)
+                With PicshowNew(memidout)
+                    .TerminatePicshowNew()
+                    .Close()
+                    PicshowNew(memidout) = Nothing
+                    PicshowNewLoaded(memidout) = -2
+                End With
                 whitebalanceproccmd = -65
                 Exit Function
             End Try
@@ -192,6 +198,12 @@ Partial Public Class frmImrMain
 
                 msgstr = ex.Message
                 myMsgBox(msgstr, MsgBoxStyle.OkOnly, APPNAME)
+                With PicshowNew(memidout)
+                    .TerminatePicshowNew()
+                    .Close()
+                    PicshowNew(memidout) = Nothing
+                    PicshowNewLoaded(memidout) = -2
+                End With
                 whitebalanceproccmd = -65
                 Exit Function
             End Try
@@ -201,6 +213,7 @@ Partial Public Class frmImrMain
             With PicshowNew(memidout)
                 .pb1.SizeMode = PictureBoxSizeMode.Normal
                 imbmapout = New Bitmap(Wn, Hn)
+                If Not (.pb1.Image Is Nothing) Then .pb1.Image.Dispose()
                 .pb1.Image = imbmapout
                 .pb1Height = Hn
                 .pb1Width = Wn
@@ -230,6 +243,7 @@ Partial Public Class frmImrMain
             ' The output bitmap is 32-bit ARGB and starts with the input DPI.
             imbmapout = New Bitmap(Wn, Hn, Imaging.PixelFormat.Format32bppArgb)
             imbmapout.SetResolution(ImInWDpi, ImInHDpi)
+            If Not (PicshowNew(memidout).pb1.Image Is Nothing) Then PicshowNew(memidout).pb1.Image.Dispose()
             PicshowNew(memidout).pb1.Image = CType(imbmapout, System.Drawing.Image)
 
             With PicshowNew(memidout).pb1

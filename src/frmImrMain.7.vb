@@ -195,7 +195,7 @@ Partial Public Class frmImrMain
         Else
             tmpfn = tbImInFN.Text
             i_mempos = imrModule.fn2picmemid(tmpfn)
-            If i_mempos > 0 Then
+            If i_mempos >= 0 Then
                 tmpfn = PicshowNew(i_mempos).pathname
             Else
                 nfn = imrModule.fnim2wh(tmpfn, hei, wid)

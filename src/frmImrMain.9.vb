@@ -165,10 +165,13 @@ Partial Public Class frmImrMain
             ' later steps always get ARGB.
             If (Clipboard.GetImage().PixelFormat <> Imaging.PixelFormat.Format32bppArgb) Then
                 Dim g As Graphics
+                img0.Dispose()
                 img0 = New System.Drawing.Bitmap(xdim, ydim, Imaging.PixelFormat.Format32bppArgb)
                 g = Graphics.FromImage(img0)
                 g.DrawImage(Clipboard.GetImage(), 0, 0, xdim, ydim)
+                g.Dispose()
             Else
+                img0.Dispose()
                 img0 = Clipboard.GetImage()
             End If
             Dim imfn As String
