@@ -62,6 +62,8 @@ Public Class frmImrBrowser
 
     Private Sub WebBrowser1_Navigating(ByVal sender As System.Object, ByVal e As System.Windows.Forms.WebBrowserNavigatingEventArgs) Handles WebBrowser1.Navigating
         Dim htop As Integer
+        ' The first navigation starts before any document exists, so there is no position to keep.
+        If WebBrowser1.Document Is Nothing OrElse WebBrowser1.Document.Body Is Nothing Then Exit Sub
         htop = histtop2scrolltop(hist_top(curp))
         If Math.Abs(htop - WebBrowser1.Document.Body.ScrollTop) > EPSSCROLLTOP Then set_histtop(WebBrowser1.Document.Body.ScrollTop)
     End Sub
@@ -323,10 +325,10 @@ Public Class frmImrBrowser
                 Else
                     i = InStr(amantemp, "<a ", CompareMethod.Text)
                     j = InStr(amantemp, "/a>", CompareMethod.Text)
-                    ' The match is inside link text, so the anchor goes before the enclosing "<a "
-                    ' and anchors are never nested.
-                    If i > j Then
-                        i = InStrRev(t, "<a ")
+                    ' The match is inside link text (also the last link, with no "<a " after it), so
+                    ' the anchor goes before the enclosing "<a " and anchors are never nested.
+                    If i > j Or (i = 0 And j > 0) Then
+                        i = InStrRev(t, "<a ", -1, CompareMethod.Text)
                         rest = Strings.Right(t, Len(t) - i + 1)
                         t = Strings.Left(t, i - 1)
                         t = t + s + rest

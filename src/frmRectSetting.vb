@@ -145,6 +145,11 @@ Public Class frmRectSetting
                 .xRect = 0
                 ret = False
             End If
+            ' Width and height are held to at least 1, as setValuesofRectSetting does.
+            If (.wRect < 1) Then
+                .wRect = 1
+                ret = False
+            End If
             ' x is clamped before the width. An x past the right edge leaves a one-pixel-wide
             ' region in the last column.
             If (.xRect + 1 > .Wimorg) Then
@@ -157,6 +162,10 @@ Public Class frmRectSetting
             End If
             If (.yRect < 0) Then
                 .yRect = 0
+                ret = False
+            End If
+            If (.hRect < 1) Then
+                .hRect = 1
                 ret = False
             End If
             ' Same rule as for x, using Himorg for the rows.

@@ -9,10 +9,10 @@ Public Class HelpTests
 
     Private Shared ReadOnly outDir As String = IO.Path.GetDirectoryName(GetType(frmImrBrowser).Assembly.Location)
 
-    ''' <summary>Opens the manual of the culture and clicks Find with the keyword.</summary>
-    Private Shared Function search(ByVal culture As String, ByVal keyword As String, ByRef copy As String) As List(Of String)
+    ''' <summary>Opens the manual of the culture (from dir when given) and clicks Find with the keyword.</summary>
+    Private Shared Function search(ByVal culture As String, ByVal keyword As String, ByRef copy As String, Optional ByVal dir As String = Nothing) As List(Of String)
         cultureCur = culture
-        DirProgram = outDir
+        DirProgram = If(dir, outDir)
         Dim f As New frmImrBrowser
         Dim seen As List(Of String) = TestUi.Answering("OK_Button", Sub()
                                                                           f.Show()
@@ -20,11 +20,25 @@ Public Class HelpTests
                                                                           f.tstbSearch.Text = keyword
                                                                           f.tsbFind.PerformClick()
                                                                       End Sub)
-        Dim files() As String = IO.Directory.GetFiles(outDir, "*__imrBrowserTemp*.html")
+        Dim files() As String = IO.Directory.GetFiles(DirProgram, "*__imrBrowserTemp*.html")
         copy = If(files.Length > 0, IO.File.ReadAllText(files(0), Encoding.GetEncoding(932)), Nothing)
         f.Close()
         Return seen
     End Function
+
+    <Fact>
+    Public Sub Manual_NavigatingBeforeAnyDocumentKeepsNoPosition()
+        cultureCur = "en-US"
+        DirProgram = outDir
+        Dim f As New frmImrBrowser
+        f.Show()
+        ' An HTML engine raises Navigating for the URL that Load sets, before any document exists
+        ' (Mono's WebBrowser raises none, so it is raised here as an engine would).
+        Dim e As New WebBrowserNavigatingEventArgs(New Uri(IO.Path.Combine(outDir, "imrManEng.html")), "")
+        GetType(WebBrowser).GetMethod("OnNavigating", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.WebBrowser1, {e})
+        Assert.Equal(Color.DarkGray, f.tsbBackward.ForeColor)
+        f.Close()
+    End Sub
 
     <Fact>
     Public Sub ManualSearch_JapaneseKeyword_WritesCopyWithAnchorsAndRemovesItOnClose()
@@ -36,6 +50,17 @@ Public Class HelpTests
         Assert.Contains("<a name=""imrINDEX1x1""></a><a href=""#view"">画像ウィンドウ", copy)
         Assert.Contains("<a name=""imrINDEX1x2""></a>", copy)
         Assert.Empty(IO.Directory.GetFiles(outDir, "*__imrBrowserTemp*.html"))
+    End Sub
+
+    <Fact>
+    Public Sub ManualSearch_UpperCaseLinkTags_AnchorGoesBeforeTheLink()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "helptests")
+        IO.Directory.CreateDirectory(dir)
+        Dim man As String = IO.File.ReadAllText(IO.Path.Combine(outDir, "imrManEng.html"), Encoding.GetEncoding(932))
+        IO.File.WriteAllText(IO.Path.Combine(dir, "imrManEng.html"), man.Replace("<a ", "<A ").Replace("</a>", "</A>"), Encoding.GetEncoding(932))
+        Dim copy As String = Nothing
+        Assert.Empty(search("en-US", "Image windows", copy, dir))
+        Assert.Contains("<a name=""imrINDEX1x1""></a><A href=""#view"">Image windows</A>", copy)
     End Sub
 
     <Fact>

@@ -227,6 +227,25 @@ Public Class ViewerTests
     End Sub
 
     <Fact>
+    Public Sub Trim_AZeroWidthAndNegativeHeightAreHeldToOnePixelBeforeOKAccepts()
+        Dim p As frmPicShow = Open(40, 30, "tz")
+        Dim n As Integer
+        Dim seen As List(Of String) = TestUi.Answering("OK_Button",
+            Sub() TestUi.Answering(Of frmRectSetting)(Sub(f)
+                                                          If Application.OpenForms.OfType(Of frmMsgDialog)().Any() Then Exit Sub
+                                                          n += 1
+                                                          If n = 1 Then f.TextBox1.Text = 3 : f.TextBox2.Text = 4 : f.TextBox3.Text = 0 : f.TextBox4.Text = -2
+                                                          f.Button1.PerformClick()
+                                                      End Sub, Sub() p.TrimRectWinToolStripMenuItem.PerformClick()))
+        ' The first OK shows the held values (3, 4) 1 x 1 with a message; the second accepts them.
+        Assert.Equal(2, n)
+        Assert.Single(seen)
+        Dim t As frmPicShow = PicshowNew(picnum2picmemid_check(p.picnum + 1))
+        Assert.Equal(1, t.Wimorg) : Assert.Equal(1, t.Himorg)
+        Assert.Equal(Col(3, 4).ToArgb(), Px(t, 0, 0).ToArgb())
+    End Sub
+
+    <Fact>
     Public Sub Rectangle_OnOffTogglesAndABadRectangleBecomesTheWholeImage()
         Dim p As frmPicShow = Open(40, 30)
         p.xywhRectDispON = False : p.wRect = 0
