@@ -284,6 +284,8 @@ Public Class frmAffine
                 End If
             Next
         End With
+        Pen1.Dispose()
+        Pen2.Dispose()
     End Sub
 
     Private Sub nudx1y1x2y2_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles nudx1.ValueChanged, nudy1.ValueChanged, nudx2.ValueChanged, nudy2.ValueChanged
@@ -490,6 +492,11 @@ Errorpb1Rotate:
                     .a = Nothing : .r = Nothing : .g = Nothing : .b = Nothing
                     strEX = ex.Message
                     myMsgBox(strEX, MsgBoxStyle.OkOnly, APPNAME)
+                    ' The pixels are gone, so the window ends as on the memory error below.
+                    PicshowNew(picmemid).TerminatePicshowNew()
+                    Me.Close()
+                    PicshowNewLoaded(picmemid) = -2
+                    frmImrMain.Cursor = cursorold
                     Exit Sub
                 End Try
             End With

@@ -123,7 +123,7 @@ Public Class frmMsgDialog
 
         ' A single OK is centred. With two buttons, OK ends 10 left of centre and Cancel starts 10
         ' right of it, 20 apart. Cancel is placed even when hidden.
-        If (0 = (MBStyle And &HFF)) Then
+        If (0 = (MBStyle And &HF)) Then
             OK_Button.Left = (Me.Width - OK_Button.Width) / 2
         Else
             OK_Button.Left = Me.Width / 2 - OK_Button.Width - 10

@@ -31,13 +31,13 @@ Public Class frmNewImage
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        Dim w As Integer
-        Dim h As Integer
+        Dim w As Double
+        Dim h As Double
         Dim d As Single
         Dim ret As Integer
 
-        ' Val returns a Double, which is then held to 1..16383; only the low bound is written back
-        ' to the box.
+        ' Val returns a Double, which is held to 1..16383 before it becomes an Integer, so a huge
+        ' size cannot overflow; only the low bound is written back to the box.
         w = Val(tbWnewim.Text)
         If (w < 1) Then
             w = 1

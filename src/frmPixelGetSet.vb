@@ -625,6 +625,9 @@ Public Class frmPixelGetSet
         grfx.DrawLine(pen2, xf2, yf1, xf2, yf2)
         grfx.DrawLine(pen2, xf2, yf2, xf1, yf2)
         grfx.DrawLine(pen2, xf1, yf2, xf1, yf1)
+        grfx.Dispose()
+        pen1.Dispose()
+        pen2.Dispose()
     End Sub
 
     Public Sub imrDrawLineinPb1(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
@@ -716,6 +719,8 @@ Public Class frmPixelGetSet
                 End If
             Next
         End With
+        penback.Dispose()
+        penfore.Dispose()
     End Sub
     ''' <summary>
     ''' Same as imrDrawLineinPb1, but draws two lines on pb1 and on each overlay.
@@ -823,6 +828,8 @@ Public Class frmPixelGetSet
                 End If
             Next
         End With
+        penback.Dispose()
+        penfore.Dispose()
 
     End Sub
 

@@ -1375,6 +1375,8 @@ Public Class frmTranspCol
             Next
 
         End With
+        p1.Dispose()
+        p2.Dispose()
 
     End Sub
 
@@ -1495,6 +1497,8 @@ Public Class frmTranspCol
                 End With
             Next
         End With
+        p1.Dispose()
+        p2.Dispose()
 
     End Sub
 
