@@ -1601,7 +1601,7 @@ Module imrDLLcallModule
         cbo.r = Nothing
         cbo.g = Nothing
         cbo.b = Nothing
-        Return 0
+        Return rc
     End Function
 
     Public Sub imrGradateArea(ByRef imbmp As Bitmap, ByVal aonly1 As Boolean, ByVal c1 As BGRACOL, ByVal aonly2 As Boolean, ByVal c2 As BGRACOL, _

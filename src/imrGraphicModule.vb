@@ -165,7 +165,7 @@ Public Module imrGraphicModule
         ' the stride.
         Dim bmpdata As BitmapData = bmp.LockBits( _
                             New Rectangle(0, 0, wim, him), _
-                            ImageLockMode.WriteOnly, _
+                            ImageLockMode.ReadOnly, _
                             PixelFormat.Format32bppArgb)
         Dim p As IntPtr = bmpdata.Scan0
         imrDLLcallModule.bmpdata2cbuf(p, bmpdata.Stride, wim, x, y, wroi, hroi, cbuffer, alpha)
@@ -195,7 +195,7 @@ Public Module imrGraphicModule
 
         Dim bmpdata As BitmapData = bmp.LockBits( _
                             New Rectangle(0, 0, wim, him), _
-                            ImageLockMode.WriteOnly, _
+                            ImageLockMode.ReadWrite, _
                             PixelFormat.Format32bppArgb)
         Dim p As IntPtr = bmpdata.Scan0
         imrDLLcallModule.bmpdatafromcbuf(p, bmpdata.Stride, wim, x, y, wroi, hroi, cbuffer, argbtransp)
@@ -515,7 +515,7 @@ Public Module imrGraphicModule
 
         Dim im2 As Bitmap = CType(im, Bitmap)
 
-        Dim dx, dy, dxy, ind, wimorg, xmin, xmax, ymin, ymax, y, x As Integer
+        Dim dx, dy, dxy, ind, wimorg, xmin, xmax, ymin, ymax, y, x, xi, yi As Integer
         Dim a, b, xr, xr2, yr, yr2 As Single
         wimorg = im.Width : xr = x1 : yr = y1 : xr2 = x2 : yr2 = y2
         dx = Math.Abs(x2 - x1) : dy = Math.Abs(y2 - y1) : dxy = dx - dy
@@ -538,13 +538,14 @@ Public Module imrGraphicModule
             Else
                 xmin = x2 : xmax = x1
             End If
-            For x = xmin To xmax
+            For xi = xmin To xmax
+                x = xi
                 ' CInt rounds halves to even. From (0,0) to (4,2) the slope is 0.5 and the y
                 ' values are 0, 0, 1, 2, 2.
                 y = CInt(a * x + b)
                 Dim cc As Color = Color.FromArgb(CInt(c.a), CInt(c.r), CInt(c.g), CInt(c.b))
                 ' imrSetPixel takes x and y ByRef and clamps them into the image, so ind below is
-                ' computed from the clamped point.
+                ' computed from the clamped point; the loop runs on xi, which the clamp leaves alone.
                 imrSetPixel(im2, x, y, cc)
                 If pb2id = 0 Then
                     ind = y * wimorg + x
@@ -564,7 +565,8 @@ Public Module imrGraphicModule
             Else
                 ymin = y2 : ymax = y1
             End If
-            For y = ymin To ymax
+            For yi = ymin To ymax
+                y = yi
                 x = CInt(a * y + b)
                 Dim cc As Color = Color.FromArgb(CInt(c.a), CInt(c.r), CInt(c.g), CInt(c.b))
                 imrSetPixel(im2, x, y, cc)
@@ -596,7 +598,7 @@ Public Module imrGraphicModule
 
         Dim im2 As Bitmap = CType(im, Bitmap)
 
-        Dim dx, dy, dxy, ind, wimorg, xmin, xmax, ymin, ymax, y, x As Integer
+        Dim dx, dy, dxy, ind, wimorg, xmin, xmax, ymin, ymax, y, x, xi, yi As Integer
         Dim a, b, xr, xr2, yr, yr2 As Single
         wimorg = im.Width : xr = x1 : yr = y1 : xr2 = x2 : yr2 = y2
         dx = Math.Abs(x2 - x1) : dy = Math.Abs(y2 - y1) : dxy = dx - dy
@@ -620,7 +622,8 @@ Public Module imrGraphicModule
             Else
                 xmin = x2 : xmax = x1
             End If
-            For x = xmin To xmax
+            For xi = xmin To xmax
+                x = xi
                 y = CInt(a * x + b)
                 ccol = imrGetPixel(im2, x, y)
                 cc = Color.FromArgb(alpha, CInt(ccol.R), CInt(ccol.G), CInt(ccol.B))
@@ -640,7 +643,8 @@ Public Module imrGraphicModule
             Else
                 ymin = y2 : ymax = y1
             End If
-            For y = ymin To ymax
+            For yi = ymin To ymax
+                y = yi
                 x = CInt(a * y + b)
                 ccol = imrGetPixel(im2, x, y)
                 cc = Color.FromArgb(alpha, CInt(ccol.R), CInt(ccol.G), CInt(ccol.B))

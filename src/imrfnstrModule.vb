@@ -153,9 +153,10 @@ Module imrfnstrModule
             Exit Function
         ElseIf Left(fn, 2) = "\\" Then
             ' For "\\srv\share\a" the two searches find positions 6 and 12, so "\\srv\share" is
-            ' checked.
+            ' checked. With no backslash after the share name, the whole of fn is checked.
             L = InStr(3, fn, "\")
             L = InStr(L + 1, fn, "\"c)
+            If L = 0 Then L = Len(fn) + 1
             tmps = Left(fn, L - 1)
             If System.IO.Directory.Exists(tmps) Then
                 fnIstheDriveNameOK = True
@@ -378,7 +379,8 @@ Module imrfnstrModule
         Double2UnderbarString = s
     End Function
     Function Double2String(ByVal dval As Double, ByVal nfp As Integer)
-        Dim iv, ip, one As Integer
+        Dim iv As Long
+        Dim ip, one As Integer
         Dim v As Double
         Dim v0, v1, v10 As Double
         Dim ret As String
@@ -397,8 +399,8 @@ Module imrfnstrModule
             nfp = 8
         End If
         v = 10.0 ^ nfp
-        ' The assignment converts to Integer with rounding, so dval times 10^nfp must fit an
-        ' Integer; with nfp = 8, dval must stay below about 21.47.
+        ' The assignment converts to Long with rounding, so dval times 10^nfp must fit a Long;
+        ' with nfp = 8, dval must stay below about 9.2E+10.
         iv = dval * v
 
         v = iv / v

@@ -183,4 +183,14 @@ Public Class EngineTests
         Assert.Equal(CByte(3), cout.b(3))
         Assert.Equal(CByte(10), cout.r(8))
     End Sub
+
+    <Fact>
+    Public Sub Icon_AFileThatCannotBeWrittenIsReported()
+        Using b As New Bitmap(20, 10, PixelFormat.Format32bppArgb)
+            Dim im As Image = b
+            Dim fn As String = tmp("nodir/a.ico")                      ' in a folder that does not exist
+            Assert.NotEqual(0, im2icofile(im, fn))
+            Assert.False(IO.File.Exists(fn))
+        End Using
+    End Sub
 End Class
