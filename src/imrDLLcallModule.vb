@@ -1104,6 +1104,7 @@ Module imrDLLcallModule
         rc = imr_rotatearbit(deg, vcol, _
                                   win, hin, bufin.r(0), bufin.g(0), bufin.b(0), bufin.a(0), _
                                   wout, hout, bufout.r(0), bufout.g(0), bufout.b(0), bufout.a(0))
+        imrRotateArbit = rc
     End Function
     'jimrwhitebalance
     Public Function imrwhitebalance(ByRef cin As ARGBBUF, ByRef cout As ARGBBUF, ByVal w As Integer, ByVal h As Integer) As Integer
@@ -1446,10 +1447,12 @@ Module imrDLLcallModule
     Public Function imr32from8bitIm(ByVal bit32imp As IntPtr, ByVal sride32 As Integer, ByVal w As Integer, ByVal h As Integer, ByRef pal() As Integer, ByRef npaltransp As Integer, ByVal bit8imp As IntPtr, ByVal sride8 As Integer) As Integer
         Dim rc As Integer
         rc = imr_32from8bitim(bit32imp, sride32, w, h, pal(0), npaltransp, bit8imp, sride8)
+        imr32from8bitIm = rc
     End Function
     Public Function imr32to8bitIm(ByVal bit32imp As IntPtr, ByVal sride32 As Integer, ByVal w As Integer, ByVal h As Integer, ByRef pal() As Integer, ByRef npaltotal As Integer, ByVal bit8imp As IntPtr, ByVal sride8 As Integer, ByVal nvshift As Integer) As Integer
         Dim rc As Integer
         rc = imr_32to8bitim(bit32imp, sride32, w, h, pal(0), npaltotal, bit8imp, sride8, nvshift)
+        imr32to8bitIm = rc
     End Function
 
     Public Function im2icofile(ByRef im As Image, ByVal fn As String) As Integer
@@ -1589,6 +1592,7 @@ Module imrDLLcallModule
         imtopp = imdata.Scan0()
         rc = imr_im2icofile(imtopp, imdata.Stride(), imsquare, imsquare, fn)
         bmp.UnlockBits(imdata)
+        bmp.Dispose()
         cbt1.a = Nothing
         cbt1.r = Nothing
         cbt1.g = Nothing

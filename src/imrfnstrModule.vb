@@ -291,9 +291,10 @@ Module imrfnstrModule
         ' returns filename without its .extension
         ' returns filename as it is while extension does not exist
         Dim pos As Integer
-        ' Searches the whole string, so "C:\a.b\c" gives "C:\a".
+        ' A dot before the last folder separator belongs to a folder name, so "C:\a.b\c" comes back
+        ' unchanged.
         pos = InStrRev(fn, ".", -1, CompareMethod.Text)
-        If pos < 1 Then
+        If pos <= InStrRev(Replace(fn, "/", "\"), "\") Then
             fnDelExtension = fn
         Else
             fnDelExtension = Left(fn, pos - 1)
