@@ -341,7 +341,7 @@ Module imrfnstrModule
     ' =============================================================================
     Function Double2UnderbarString(ByRef dval As Double) As String
         Dim dtmp As Double
-        Dim itmp As Integer
+        Dim itmp As Long
         Dim l, s As String
         Dim i As Integer
         ' convert double-variable to the string, specifying 1000/1.

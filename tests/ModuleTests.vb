@@ -144,5 +144,6 @@ Public Class ModuleTests
         Assert.Equal("", fnCorrectDirNameOnly_woyen("\\nosuchserver27\share"))
         Assert.Equal("100", Double2String(100, 8))
         Assert.Equal("21p25", Double2String(21.25, 8))
+        Assert.Equal("300000_5", Double2UnderbarString(300000.5))
     End Sub
 End Class
