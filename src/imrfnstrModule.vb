@@ -153,9 +153,10 @@ Module imrfnstrModule
             Exit Function
         ElseIf Left(fn, 2) = "\\" Then
             ' For "\\srv\share\a" the two searches find positions 6 and 12, so "\\srv\share" is
-            ' checked.
+            ' checked. With no backslash after the share name, the whole of fn is checked.
             L = InStr(3, fn, "\")
             L = InStr(L + 1, fn, "\"c)
+            If L = 0 Then L = Len(fn) + 1
             tmps = Left(fn, L - 1)
             If System.IO.Directory.Exists(tmps) Then
                 fnIstheDriveNameOK = True
@@ -290,9 +291,10 @@ Module imrfnstrModule
         ' returns filename without its .extension
         ' returns filename as it is while extension does not exist
         Dim pos As Integer
-        ' Searches the whole string, so "C:\a.b\c" gives "C:\a".
+        ' A dot before the last folder separator belongs to a folder name, so "C:\a.b\c" comes back
+        ' unchanged.
         pos = InStrRev(fn, ".", -1, CompareMethod.Text)
-        If pos < 1 Then
+        If pos <= InStrRev(Replace(fn, "/", "\"), "\") Then
             fnDelExtension = fn
         Else
             fnDelExtension = Left(fn, pos - 1)
@@ -339,7 +341,7 @@ Module imrfnstrModule
     ' =============================================================================
     Function Double2UnderbarString(ByRef dval As Double) As String
         Dim dtmp As Double
-        Dim itmp As Integer
+        Dim itmp As Long
         Dim l, s As String
         Dim i As Integer
         ' convert double-variable to the string, specifying 1000/1.
@@ -378,7 +380,8 @@ Module imrfnstrModule
         Double2UnderbarString = s
     End Function
     Function Double2String(ByVal dval As Double, ByVal nfp As Integer)
-        Dim iv, ip, one As Integer
+        Dim iv As Long
+        Dim ip, one As Integer
         Dim v As Double
         Dim v0, v1, v10 As Double
         Dim ret As String
@@ -397,8 +400,8 @@ Module imrfnstrModule
             nfp = 8
         End If
         v = 10.0 ^ nfp
-        ' The assignment converts to Integer with rounding, so dval times 10^nfp must fit an
-        ' Integer; with nfp = 8, dval must stay below about 21.47.
+        ' The assignment converts to Long with rounding, so dval times 10^nfp must fit a Long;
+        ' with nfp = 8, dval must stay below about 9.2E+10.
         iv = dval * v
 
         v = iv / v
