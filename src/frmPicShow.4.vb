@@ -596,6 +596,7 @@ Partial Public Class frmPicShow
             myMsgBox(serr1, MsgBoxStyle.OkOnly, APPNAME)
             imSave = False
             frmImrMain.Cursor = current_cursor
+            imrFileNameDialogOpen = False
             Exit Function
         End Try
 

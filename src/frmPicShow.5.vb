@@ -167,6 +167,7 @@ Partial Public Class frmPicShow
                 r = New Rectangle(x, y, w, h)
                 ' Drawing the source rectangle r at 0,0 crops the shown image to w x h.
                 g.DrawImage(pb1.Image, 0, 0, r, GraphicsUnit.Pixel)
+                g.Dispose()
             End If
 
             '-----重なった位置のpb2を貼り付ける-----------------------------------
@@ -302,8 +303,9 @@ Partial Public Class frmPicShow
             i = pb2Zorder2pb2id(j)
             xpb1 = pb2iminpb1im(i).Left
             ypb1 = pb2iminpb1im(i).Top
-            wpb2 = pb2ltwh(i).Width
-            hpb2 = pb2ltwh(i).Height
+            ' The overlay's own size in image pixels; pb2ltwh holds the zoomed display size.
+            wpb2 = pb2(i).Image.Width
+            hpb2 = pb2(i).Image.Height
             bmppb2 = pb2(i).Image
             With pb1imRect
                 ' Giving the overlay the target's resolution makes DrawImage at a point copy
@@ -403,6 +405,7 @@ Partial Public Class frmPicShow
                 g.DrawImage(pb2(i).Image, n1cl, n2cl, rs, GraphicsUnit.Pixel)
             End If
         Next j
+        g.Dispose()
     End Sub
     ''' <summary>
     ''' Keeps pathname, picstate and the window title in step with a new file name. Does nothing
@@ -691,7 +694,7 @@ Partial Public Class frmPicShow
             '----まず,Xに対する処理---縮小の場合------------------------------------
             If zoom_new < 0 And _
             ((zoom_new <> zoom_old) Or pb1RotatedON Or _
-             pb1DrawLeftClickDownON) Then
+             pb1DispMemRefreshON Or pb1DrawLeftClickDownON) Then
                 '-----x座標の処理が終了-----------------------------------------
                 y_img = -zoom_new \ 2 : x_img = y_img
                 ' For zoom -4, both offsets passed to getReducesSize and disp_reduce are 4\2 = 2.
@@ -780,6 +783,7 @@ Partial Public Class frmPicShow
                 End If
 
             End With
+            br.Dispose()
         Catch ex3
             ' A drawing failure only beeps. The overlays are still refreshed and the guard is
             ' released.

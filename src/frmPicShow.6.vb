@@ -258,7 +258,7 @@ Partial Public Class frmPicShow
             Me.Close()
 
             PicshowNewLoaded(picmemid) = LOADEDPicShowNew.hadCloseBecauseOfMemoryError
-            pb1Rotate = reti
+            pb1Rotate = ret
             frmImrMain.Cursor = cur
             Exit Function
         End If
@@ -429,6 +429,8 @@ Partial Public Class frmPicShow
                 gr.Dispose()
             End If
         Next
+        pn1.Dispose()
+        pn2.Dispose()
     End Sub
 
     Private Sub RectDelToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RectDelToolStripMenuItem.Click
@@ -781,6 +783,9 @@ Partial Public Class frmPicShow
         AndAlso frmPixelGetSet.rbNoEffect.Checked = False Then
             x = ximfromzoom(xz)
             y = yimfromzoom(yz)
+            ' The last display column or row of a reduced view can map past the image.
+            If x >= Wimorg Then x = Wimorg - 1 Else If x < 0 Then x = 0
+            If y >= Himorg Then y = Himorg - 1 Else If y < 0 Then y = 0
             ' The channel arrays are row-major. With Wimorg 640, x 10 and y 2, the index is 1290.
             cndx = y * Wimorg + x
             With frmPixelGetSet
@@ -839,6 +844,8 @@ Partial Public Class frmPicShow
             If frmTranspCol.rbTargetCol.Checked Then
                 x = ximfromzoom(xz)
                 y = yimfromzoom(yz)
+                If x >= Wimorg Then x = Wimorg - 1 Else If x < 0 Then x = 0
+                If y >= Himorg Then y = Himorg - 1 Else If y < 0 Then y = 0
                 cndx = y * Wimorg + x
                 With cbuf(picmemid)
                     pc = Color.FromArgb(.a(cndx), .r(cndx), .g(cndx), .b(cndx))

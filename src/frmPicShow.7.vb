@@ -600,8 +600,8 @@ Partial Public Class frmPicShow
                     .rbLowerRight.Text = "Lower Right(" & xnew & "," & ynew & ")"
                 End If
             End With
-            ' The size counts both corners. A corner more than one pixel left of or above xRect,
-            ' yRect gives a negative size, which setRectRegionPara flips.
+            ' The size counts both corners. A corner left of or above xRect, yRect gives a zero
+            ' or negative size, which setRectRegionPara flips.
             wRect = xnew - xRect + 1 : hRect = ynew - yRect + 1
             pb1.Refresh()
         End If
@@ -621,13 +621,13 @@ Partial Public Class frmPicShow
             Dim i, r, g, b, alpha As Integer
             If .rbUpperLeft.Checked Then .rbUpperLeft.Checked = False
             If .rbLowerRight.Checked Then .rbLowerRight.Checked = False
-            ' A negative width means the lower-right corner went left of xRect, so the box is
-            ' flipped to cover both corners. Example: xRect 20 with wRect -5 puts the other corner
-            ' at 14. The result is xRect 14 and wRect 7, which covers columns 14 to 20.
-            If wRect < 0 Then
+            ' A zero or negative width means the lower-right corner went left of xRect, so the box
+            ' is flipped to cover both corners. Example: xRect 20 with wRect -5 puts the other
+            ' corner at 14. The result is xRect 14 and wRect 7, which covers columns 14 to 20.
+            If wRect <= 0 Then
                 xRect = xRect + wRect - 1 : wRect = -wRect + 2
             End If
-            If hRect < 0 Then
+            If hRect <= 0 Then
                 yRect = yRect + hRect - 1 : hRect = -hRect + 2
             End If
             ' The flag is raised only while the four boxes are written here, so code in

@@ -359,6 +359,7 @@ Partial Public Class frmPicShow
 						
 						Dim sb1 As New System.Drawing.SolidBrush(Panel1.BackColor)
 						e.Graphics.FillRectangle(sb1, rIsect.x, rIsect.y, rIsect.w, rIsect.h)
+						sb1.Dispose()
 
 						e.Graphics.DrawImage(pb1.Image, New Rectangle( _
 						rIsect.x, rIsect.y, rIsect.w, rIsect.h), New Rectangle( _
@@ -422,6 +423,7 @@ Partial Public Class frmPicShow
 						
 						Dim sb1 As New System.Drawing.SolidBrush(Panel1.BackColor)
 						e.Graphics.FillRectangle(sb1, rIsect.x, rIsect.y, rIsect.w, rIsect.h)
+						sb1.Dispose()
 					
 						e.Graphics.DrawImage(pb1.Image, New Rectangle( _
 						rIsect.x, rIsect.y, rIsect.w, rIsect.h), New Rectangle( _
@@ -478,8 +480,8 @@ Partial Public Class frmPicShow
 				' With a negative zoom, -pb1disp_zoom is the block size, and the source position
 				' is rounded down to a whole block. For example, with zoom -4, Left 10 becomes 8.
 				' btmp is reused as the top.
-				wtmp = pb2imshown(ipb2).Left \ btmp * btmp
-				btmp = pb2imshown(ipb2).Top \ btmp * btmp
+				wtmp = (pb2imshown(ipb2).Left \ btmp) * btmp
+				btmp = (pb2imshown(ipb2).Top \ btmp) * btmp
 			Else
 				wtmp = pb2imshown(ipb2).Left
 				btmp = pb2imshown(ipb2).Top
@@ -523,6 +525,8 @@ Partial Public Class frmPicShow
 		Dim n As Integer
 		n = pb2id_curMDown
 		If n < 0 Or n > PB2MAX Then
+			frmImrMain.Cursor = crs1
+			PicshowNew(picmemid).Cursor = crs2
 			Exit Sub
 		End If
 		pb = pb2(n)
@@ -677,6 +681,7 @@ Partial Public Class frmPicShow
 			bmp1 = New System.Drawing.Bitmap(w, h, Drawing.Imaging.PixelFormat.Format32bppArgb)
 			g = System.Drawing.Graphics.FromImage(bmp1)
 			g.DrawImage(System.Windows.Forms.Clipboard.GetImage, 0, 0, w, h)
+			g.Dispose()
 		End If
 		ClipboardNum = ClipboardNum + 1
 		

@@ -195,6 +195,20 @@ Public Class ViewerTests
     End Sub
 
     <Fact>
+    Public Sub SaveImage_AtAReducedZoomWritesEachOverlayWhole()
+        Dim p As frmPicShow = Open(40, 30, "svz")
+        Dim q As frmPicShow = Open(10, 10, "q")
+        q.ImCopyPb1ImageToolStripMenuItem.PerformClick()
+        p.ZoomHalfToolStripMenuItem.PerformClick()
+        p.imPasteToolStripMenuItem.PerformClick()       ' at image point (17, 9)
+        p.pb1.Refresh()
+        p.PngToolStripMenuItem.PerformClick()
+        Using b As New Bitmap(IO.Path.Combine(dir, "svz.png"))
+            Assert.Equal(Col(9, 9).ToArgb(), b.GetPixel(26, 18).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SaveImage_IcoWritesAnIconOfTheImage()
         lic_term_date = Today.ToOADate + 30 : cur_date = Today.ToOADate
         Dim p As frmPicShow = Open(40, 30, "svICO")
@@ -316,6 +330,63 @@ Public Class ViewerTests
         Key(p, Keys.Control Or Keys.X)
         Assert.Equal(before, Px(p, 8, 4).ToArgb())
         Assert.Equal(before, CType(p.pb1.Image, Bitmap).GetPixel(8, 4).ToArgb())
+    End Sub
+
+    ''' <summary>What a picture box paints now, as the user sees it.</summary>
+    Private Shared Function Shown(ByVal pb As PictureBox) As Bitmap
+        Dim b As New Bitmap(pb.Width, pb.Height)
+        pb.DrawToBitmap(b, New Rectangle(0, 0, pb.Width, pb.Height))
+        Return b
+    End Function
+
+    <Fact>
+    Public Sub FixOverlay_AtAReducedZoomTheViewShowsIt()
+        Dim p As frmPicShow = Open(40, 30)
+        Dim q As frmPicShow = Open(10, 10, "q")
+        q.ImCopyPb1ImageToolStripMenuItem.PerformClick()
+        p.ZoomHalfToolStripMenuItem.PerformClick()
+        p.imPasteToolStripMenuItem.PerformClick()       ' at view point (8, 4): image point (17, 9)
+        TestUi.Answering("OK_Button", Sub() p.FixPb2ToolStripMenuItem.PerformClick())
+        Using b As Bitmap = Shown(p.pb1)                ' view point (9, 5) shows image point (19, 11)
+            Assert.Equal(Col(2, 2).ToArgb(), b.GetPixel(9, 5).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Overlay_PartlyLeftOfAReducedViewShowsItsOwnVisiblePart()
+        Dim p As frmPicShow = Open(100, 80)
+        Dim q As frmPicShow = Open(40, 40, "q")
+        q.ImCopyPb1ImageToolStripMenuItem.PerformClick()
+        p.ZoomQuaterToolStripMenuItem.PerformClick()
+        p.imPasteToolStripMenuItem.PerformClick()       ' 10 view pixels wide, at view point (8, 4)
+        For i As Integer = 1 To 11                      ' to view x -3: columns 12 to 39 stay in view
+            Key(p, Keys.Left)
+        Next
+        Using b As Bitmap = Shown(p.pb2(p.pb2id_curMDown))
+            Assert.InRange(CInt(b.GetPixel(0, 0).R), CInt(Col(12, 0).R), CInt(Col(15, 0).R))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Picking_TheLastColumnAndRowOfAReducedViewTakesTheCornerPixel()
+        lic_term_date = Today.ToOADate + 30 : cur_date = Today.ToOADate
+        Dim p As frmPicShow = Open(31, 23)
+        p.ZoomHalfToolStripMenuItem.PerformClick()
+        Dim x As Integer = p.pb1.Width - 1, y As Integer = p.pb1.Height - 1
+        Dim c As Color = Col(30, 22)
+        p.PixelGetSetToolStripMenuItem.PerformClick()
+        F.frmPixelGetSet.rbPixelGet.Checked = True
+        Click(p, x, y)
+        With F.frmPixelGetSet
+            Assert.Equal({CDec(c.R), CDec(c.G), CDec(c.B)}, {.nudRed1.Value, .nudGreen1.Value, .nudBlue1.Value})
+            .Close()
+        End With
+        p.TransparentPb1ToolStripMenuItem.Enabled = True
+        p.TransparentPb1ToolStripMenuItem.PerformClick()
+        F.frmTranspCol.rbTargetCol.Checked = True
+        Click(p, x, y)
+        Assert.Equal("rgb=(" & c.R & "," & c.G & "," & c.B & ")", F.frmTranspCol.lblTargetColVal.Text)
+        F.frmTranspCol.Close()
     End Sub
 
     <Fact>
