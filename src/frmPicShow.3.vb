@@ -64,10 +64,13 @@ Partial Public Class frmPicShow
                                     Catch ex As Exception
                                         .r = Nothing : .g = Nothing : .b = Nothing : .a = Nothing
                                         myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
+                                        PicshowNewLoaded(picmemid) = -2
                                         Exit Sub
                                     End Try
                                 End With
                                 ret = bmp32read(pathname, wimNew, himNew, dpiX, dpiY, cbuf(picmemid))
+                                ' bmp32read has shown its message; the slot is marked failed.
+                                If ret <> 0 Then PicshowNewLoaded(picmemid) = -2 : Exit Sub
                                 ' The shown bitmap is built from cbuf, so it carries the alpha
                                 ' read by bmp32read and the file's resolution.
                                 pbim = New Bitmap(wimNew, himNew, Imaging.PixelFormat.Format32bppArgb)
@@ -99,6 +102,8 @@ Partial Public Class frmPicShow
                     Else
                         myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
                     End If
+                    ' A file that could not be read leaves the slot marked failed, not as it was.
+                    PicshowNewLoaded(picmemid) = -2
                     Exit Sub
                 End Try
 

@@ -250,6 +250,8 @@ Partial Public Class frmPicShow
                     End If
                 Case 12288  '-----ico写込み処理
                     h = im2icofile(bmp, fn)
+                    ' An icon the engine could not write is reported like any other save error.
+                    If h <> 0 Then Throw New IOException(fn)
                 Case 16384  '-----jpeg写込み処理
                     eps = New Imaging.EncoderParameters(1)
                     ' quality is passed to the JPEG encoder unchanged as its Quality parameter.

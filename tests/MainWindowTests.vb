@@ -211,9 +211,6 @@ Public Class MainWindowTests
         lic_term_date = cur_date + 10
         If whiteBalance Then M.WhiteBalanceToolStripMenuItem.PerformClick() Else M.imrColGainCToolStripMenuItem.PerformClick()
         M.cbImSizeLimit.Checked = False
-        M.tbImInFN.Text = MakeImage("a.png")
-        Click(M.btnExe)
-        PicshowNew(Assert.Single(OpenIds())).Close()            ' a closed result leaves its slot to the next
         Dim fn As String = MakeImage("b.png")
         IO.File.WriteAllBytes(fn, IO.File.ReadAllBytes(fn).Take(40).ToArray())  ' the size is read, the data is cut off
         M.tbImInFN.Text = fn

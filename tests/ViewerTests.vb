@@ -216,6 +216,10 @@ Public Class ViewerTests
         Using ic As New Icon(IO.Path.Combine(dir, "svICO.ico"))
             Assert.Equal(32, ic.Width)
         End Using
+        ' An icon that cannot be written is reported, not taken as saved.
+        Dim saved As Boolean = True
+        Assert.Single(TestUi.Answering("OK_Button", Sub() saved = p.Save_Image(IO.Path.Combine(dir, "nodir", "svICO.ico"), 12288, True, -1)))
+        Assert.False(saved)
     End Sub
 
     <Fact>
