@@ -187,12 +187,10 @@ Public Class frmAffine
             Exit Sub
         End If
 
-        Dim pn As frmPicShow
         Dim gr As Graphics
         Dim i As Integer
         Dim pb2id As Integer
         Dim px1 As Integer, py1 As Integer, px2 As Integer, py2 As Integer
-        Dim dx1 As Integer, dy1 As Integer, dx2 As Integer, dy2 As Integer
         ' A solid salmon line under a dashed dark-blue one, so it shows on both light and dark
         ' pixels.
         Dim Pen1 As New System.Drawing.Pen(Color.LightSalmon, 1)
@@ -210,7 +208,6 @@ Public Class frmAffine
         draw_zoomHalf = draw_zoom \ 2
         If draw_zoom > 1 Then
             draw_zoom = draw_zoom
-            dx1 = draw_zoom - 1
             If x1 <= x2 Then
                 draw_x1 = x1 * draw_zoom
                 draw_x1 += draw_zoomHalf
@@ -316,22 +313,15 @@ Public Class frmAffine
     Public Function pb1RotateArbit(ByVal d As Double, ByRef buf As ARGBBUF) As Integer
         Dim cbufsizepb1Rotate As Integer, wrot As Integer, hrot As Integer
         Dim cbuftmp As ARGBBUF
-        Dim imax As Integer, wim As Integer, him As Integer
+        Dim wim As Integer, him As Integer
         Dim ret As Integer
         Dim strupd As String
         Dim strExt As String
         Dim fl As Integer
         Dim strEX As String
         Dim ImResolutionX As Integer, ImResolutionY As Integer
-        Dim gpPaint As Graphics
         Dim bmp As Bitmap
-        Dim argb As Integer
-        Dim wd, transp As Integer
-        Dim msb As Integer
-        Dim pb1RotateLeft As Integer, pb1RotateTop As Integer
-        Dim widthpb1Rotate As Integer, heightpb1Rotate As Integer
-        Dim pb1Left As Integer, pb1Top As Integer
-        Dim pb1Width As Integer, pb1Height As Integer
+        Dim transp As Integer
 
         With PicshowNew(frmAffine_picmemid)
             wim = .Wimorg : him = .Himorg
@@ -553,7 +543,6 @@ Errorpb1Rotate:
     ''' bitmap only while no backup exists.
     ''' </summary>
     Private Sub cbufpb1orgBackup()
-        Dim pb1orgwidth As Integer, pb1orgheight As Integer
         Dim cursorold As Cursor
         Dim bmp As Image
         Dim cbufsize, fl As Integer
