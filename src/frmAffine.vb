@@ -207,7 +207,6 @@ Public Class frmAffine
         ' centre. Example: zoom 4, x = 10 gives 10*4 + 2 = 42.
         draw_zoomHalf = draw_zoom \ 2
         If draw_zoom > 1 Then
-            draw_zoom = draw_zoom
             If x1 <= x2 Then
                 draw_x1 = x1 * draw_zoom
                 draw_x1 += draw_zoomHalf
