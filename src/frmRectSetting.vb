@@ -21,7 +21,7 @@ Public Class frmRectSetting
     End Sub
 
     Private Sub frmRectSetting_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim i, i1, j1, j, jm, m, g, b As Integer
+        Dim i, i1, j1, j, jm, m, g As Integer
         Dim imx, imy As Integer
         Dim r, c As Integer
         Dim xmax, ymax As Integer
@@ -63,7 +63,6 @@ Public Class frmRectSetting
             .xywhRectDispON = True
 
             jm = PicshowNew(picmemid).Wimorg
-            b = PicshowNew(picmemid).Himorg
             ' cbuf is indexed row by row with Wimorg pixels per row, e.g. (10,2) in a 640-wide
             ' image gives 2*640+10 = 1290.
             m = j1 * jm + i1
