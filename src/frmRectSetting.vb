@@ -21,11 +21,11 @@ Public Class frmRectSetting
     End Sub
 
     Private Sub frmRectSetting_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim i, i1, j1, j, jm, m, g As Integer
+        Dim i, i1, j1, green, wim, m, red As Integer
         Dim imx, imy As Integer
-        Dim r, c As Integer
-        Dim xmax, ymax As Integer
-        Dim str1, Form1Text As String
+        Dim nbytes, blue As Integer
+        Dim w, h As Integer
+        Dim str1, picname As String
         With PicshowNew(picmemid)
             .TopMost = True
             rbUpperLeft.Checked = False
@@ -34,8 +34,8 @@ Public Class frmRectSetting
             .xywhRectFixedOK = False
             i1 = .xRect
             j1 = .yRect
-            xmax = .wRect
-            ymax = .hRect
+            w = .wRect
+            h = .hRect
             ' The lower-right corner is inclusive: x 10 with width 5 gives 14.
             imx = .xRect + .wRect - 1
 
@@ -58,37 +58,37 @@ Public Class frmRectSetting
             End If
             .xRect = i1
             .yRect = j1
-            .wRect = xmax
-            .hRect = ymax
+            .wRect = w
+            .hRect = h
             .xywhRectDispON = True
 
-            jm = PicshowNew(picmemid).Wimorg
+            wim = PicshowNew(picmemid).Wimorg
             ' cbuf is indexed row by row with Wimorg pixels per row, e.g. (10,2) in a 640-wide
             ' image gives 2*640+10 = 1290.
-            m = j1 * jm + i1
+            m = j1 * wim + i1
             With cbuf(picmemid)
-                g = .r(m) : j = .g(m) : c = .b(m)
+                red = .r(m) : green = .g(m) : blue = .b(m)
             End With
-            Me.lblCol1.BackColor = Drawing.Color.FromArgb(255, g, j, c)
+            Me.lblCol1.BackColor = Drawing.Color.FromArgb(255, red, green, blue)
 
-            m = imy * jm + imx
+            m = imy * wim + imx
             With cbuf(picmemid)
-                g = .r(m) : j = .g(m) : c = .b(m)
+                red = .r(m) : green = .g(m) : blue = .b(m)
             End With
-            Me.lblCol2.BackColor = Drawing.Color.FromArgb(255, g, j, c)
+            Me.lblCol2.BackColor = Drawing.Color.FromArgb(255, red, green, blue)
 
-            Form1Text = .picname
+            picname = .picname
             ' Code page 932 counts full-width characters as two bytes. A name over 42 bytes is cut
             ' to the shortest prefix of at least 20 characters that passes 38 bytes, then "..." is
             ' added.
-            r = System.Text.Encoding.GetEncoding(932).GetByteCount(Form1Text)
-            str1 = Form1Text
-            If (r <= 42) Then
+            nbytes = System.Text.Encoding.GetEncoding(932).GetByteCount(picname)
+            str1 = picname
+            If (nbytes <= 42) Then
             Else
                 For i = 20 To 38
-                    str1 = VB.Left(Form1Text, i)
-                    r = System.Text.Encoding.GetEncoding(932).GetByteCount(str1)
-                    If (r > 38) Then
+                    str1 = VB.Left(picname, i)
+                    nbytes = System.Text.Encoding.GetEncoding(932).GetByteCount(str1)
+                    If (nbytes > 38) Then
                         Exit For
                     End If
                 Next
@@ -239,34 +239,34 @@ Public Class frmRectSetting
     ''' </summary>
     Private Sub setValuesofRectSetting()
         Dim n, m, i, j, imx, imy As Integer
-        Dim c, a, b As Integer
+        Dim c, him, wim As Integer
         i = CInt(Val(Me.TextBox1.Text))
         j = CInt(Val(Me.TextBox2.Text))
         m = CInt(Val(Me.TextBox3.Text))
         n = CInt(Val(Me.TextBox4.Text))
-        ' b is the image width and a is the height, used as the clamp limits below.
-        b = PicshowNew(picmemid).pb1.Image.Width
-        a = PicshowNew(picmemid).pb1.Image.Height
+        ' wim is the image width and him is the height, used as the clamp limits below.
+        wim = PicshowNew(picmemid).pb1.Image.Width
+        him = PicshowNew(picmemid).pb1.Image.Height
 
         If (i < 0) Then
             i = 0
-        ElseIf (i > b - 1) Then
-            i = b - 1
+        ElseIf (i > wim - 1) Then
+            i = wim - 1
         End If
         If (m < 1) Then
             m = 1
-        ElseIf (m > b - i) Then
-            m = b - i
+        ElseIf (m > wim - i) Then
+            m = wim - i
         End If
         If (j < 0) Then
             j = 0
-        ElseIf (j > a - 1) Then
-            j = a - 1
+        ElseIf (j > him - 1) Then
+            j = him - 1
         End If
         If (n < 1) Then
             n = 1
-        ElseIf (n > a - j) Then
-            n = a - j
+        ElseIf (n > him - j) Then
+            n = him - j
         End If
 
         ' Inclusive corner used for the lower-right colour and label, e.g. j 3 with height 4 gives
@@ -274,7 +274,7 @@ Public Class frmRectSetting
         imx = i + m - 1
         imy = j + n - 1
 
-        Dim b1, c1, a1 As Integer
+        Dim green, blue, red As Integer
         With PicshowNew(picmemid)
             .xRect = i
             .yRect = j
@@ -285,15 +285,15 @@ Public Class frmRectSetting
         End With
 
         With cbuf(picmemid)
-            a1 = .r(c) : b1 = .g(c) : c1 = .b(c)
+            red = .r(c) : green = .g(c) : blue = .b(c)
         End With
-        Me.lblCol1.BackColor = Drawing.Color.FromArgb(255, a1, b1, c1)
+        Me.lblCol1.BackColor = Drawing.Color.FromArgb(255, red, green, blue)
 
         c = imy * PicshowNew(picmemid).Wimorg + imx
         With cbuf(picmemid)
-            a1 = .r(c) : b1 = .g(c) : c1 = .b(c)
+            red = .r(c) : green = .g(c) : blue = .b(c)
         End With
-        Me.lblCol2.BackColor = Drawing.Color.FromArgb(255, a1, b1, c1)
+        Me.lblCol2.BackColor = Drawing.Color.FromArgb(255, red, green, blue)
 
         If (cultureCur = "ja-JP") Then
             Me.rbUpperLeft.Text = "左上座標(" & CStr(i) & "," & CStr(j) & ")"
