@@ -69,11 +69,9 @@ Public Class frmNewImage
     ''' </summary>
     Private Function showNewImage(ByVal w As Integer, ByVal h As Integer, ByVal dpi As Single, ByVal r As Integer, ByVal g As Integer, ByVal b As Integer, ByVal a As Integer) As Integer
         Dim newtitle As String
-        Dim ps As Integer
         Dim NewBitmap As Bitmap
         Dim pmid As Integer
         Dim retval As Integer
-        Dim x As Integer
         Dim ws As Integer
         Dim i As Integer
 
@@ -104,13 +102,11 @@ Public Class frmNewImage
         PicshowNew(pmid).pb1.Image = NewBitmap
         ' Fills w*h entries, e.g. w=3, h=2 gives indices 0 to 5. The 16383 clamp keeps w*h at most
         ' 268,402,689, within Integer range.
-        x = w * h - 1
-        ps = pmid
-        For i = 0 To x
-            cbuf(ps).a(i) = a
-            cbuf(ps).r(i) = r
-            cbuf(ps).g(i) = g
-            cbuf(ps).b(i) = b
+        For i = 0 To w * h - 1
+            cbuf(pmid).a(i) = a
+            cbuf(pmid).r(i) = r
+            cbuf(pmid).g(i) = g
+            cbuf(pmid).b(i) = b
         Next i
         With PicshowNew(pmid)
             ws = imfromargbbuf(.pb1.Image, 0, 0, w, h, cbuf(pmid), .argbTranspPb1)
