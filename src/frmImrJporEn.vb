@@ -91,7 +91,7 @@ Public Class frmImrJporEn
             Return cp
         End Get
     End Property
-    Private Sub Form1_FormClosing(ByVal sender As Object, _
+    Private Sub frmImrJporEn_FormClosing(ByVal sender As Object, _
     ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Unless the flag is set, closing only hides the form, so this instance and its state stay
         ' alive.
@@ -103,7 +103,7 @@ Public Class frmImrJporEn
         End If
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSetting.Click
+    Private Sub ButtonSetting_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSetting.Click
         Dim res As Integer
 
         If (RadioButtonJP.Checked = True) Then

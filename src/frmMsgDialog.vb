@@ -35,7 +35,7 @@ Public Class frmMsgDialog
     ''' Closing from the title bar or Alt+F4 counts as a negative answer. This gives Ignore for OK
     ''' only, Cancel for OK/Cancel and No for Yes/No.
     ''' </summary>
-    Private Sub Dialog1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frmMsgDialog_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         If (retdone <> True) Then
             Call NegativeAns()
         End If
@@ -59,7 +59,7 @@ Public Class frmMsgDialog
         End Select
     End Sub
 
-    Private Sub Dialog1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMsgDialog_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         retdone = False
         Select Case MBStyle And &HFF
             Case MsgBoxStyle.OkOnly

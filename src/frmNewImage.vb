@@ -4,7 +4,7 @@ Imports System.IO
 
 Public Class frmNewImage
 
-    Private Sub TextBox4_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbNamenewim.TextChanged
+    Private Sub tbNamenewim_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbNamenewim.TextChanged
 
     End Sub
 
