@@ -97,18 +97,18 @@ Public Class frmMsgDialog
         ' The height starts at 64. The width grows to the label plus 28, and each half of Width-8
         ' must hold a button plus 20. For example, a 75-wide Cancel needs a Width of at least 198.
         Me.Height = 64
-        Dim bcount As Integer
+        Dim halfWidth As Integer
         Label1.Left = 10
         If (Label1.Width + 28 > Me.Width) Then
             Me.Width = Label1.Width + 28
         End If
 
-        bcount = (Me.Width - 8) / 2 '  8 = Margin of WIN
-        If (bcount < Cancel_Button.Width + 20) Then
+        halfWidth = (Me.Width - 8) / 2 '  8 = Margin of WIN
+        If (halfWidth < Cancel_Button.Width + 20) Then
             Me.Width = (Cancel_Button.Width + 20) * 2 + 8
         End If
-        bcount = (Me.Width - 8) / 2 '  8 = Margin of WIN
-        If (bcount < OK_Button.Width + 20) Then
+        halfWidth = (Me.Width - 8) / 2 '  8 = Margin of WIN
+        If (halfWidth < OK_Button.Width + 20) Then
             Me.Width = (OK_Button.Width + 20) * 2 + 8
         End If
 
