@@ -16,7 +16,7 @@ Public Class frmMsgDialog
                 Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Case MsgBoxStyle.OkCancel   ' 1
                 Me.DialogResult = System.Windows.Forms.DialogResult.OK
-            Case 4  ' MsgBoxStyle.YesNo: Form.DialogResult.No constant is not available, though Message box using MsgBoxStyle.Yes returns Form.DialogResult.No constant value.
+            Case MsgBoxStyle.YesNo  ' MsgBoxStyle.YesNo: Form.DialogResult.No constant is not available, though Message box using MsgBoxStyle.Yes returns Form.DialogResult.No constant value.
                 Me.DialogResult = System.Windows.Forms.DialogResult.Yes
             Case Else
                 Me.DialogResult = System.Windows.Forms.DialogResult.Ignore
@@ -52,7 +52,7 @@ Public Class frmMsgDialog
                 Me.DialogResult = System.Windows.Forms.DialogResult.Ignore
             Case MsgBoxStyle.OkCancel
                 Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
-            Case 4 ' MsgBoxStyle.YesNo: Form.DialogResult.No constant is not available, though Message box using MsgBoxStyle.Yes returns Form.DialogResult.No constant value.
+            Case MsgBoxStyle.YesNo ' MsgBoxStyle.YesNo: Form.DialogResult.No constant is not available, though Message box using MsgBoxStyle.Yes returns Form.DialogResult.No constant value.
                 Me.DialogResult = System.Windows.Forms.DialogResult.No
             Case Else
                 Me.DialogResult = System.Windows.Forms.DialogResult.Ignore
@@ -76,7 +76,7 @@ Public Class frmMsgDialog
                 End If
                 OK_Button.Visible = True
                 Cancel_Button.Visible = True
-            Case 4 ' MsgBoxStyle.YesNo: Form.DialogResult.No constant is not available, though Message box using MsgBoxStyle.Yes returns Form.DialogResult.No constant value.
+            Case MsgBoxStyle.YesNo ' MsgBoxStyle.YesNo: Form.DialogResult.No constant is not available, though Message box using MsgBoxStyle.Yes returns Form.DialogResult.No constant value.
                 If (cultureCur = "ja-JP") Then  ' 08/12/24
                     OK_Button.Text = "はい(&Y)"
                     Cancel_Button.Text = "いいえ(&N)"
