@@ -92,15 +92,10 @@ Public Class frmTranspCol
 
         With PicshowNew(picmemid)
             Dim x1Rect2, y1Rect2, wRect2, hRect2 As Integer
-            Dim bmp As Bitmap
-            Dim x2Rect2, y2Rect2 As Integer
             x1Rect2 = 0
             y1Rect2 = 0
             wRect2 = .pb2(pb2id).Image.Width
             hRect2 = .pb2(pb2id).Image.Height
-            bmp = .pb2(pb2id).Image
-            x2Rect2 = x1Rect2 + wRect2 - 1
-            y2Rect2 = y1Rect2 + hRect2 - 1
             xRect2 = x1Rect2
             yRect2 = y1Rect2
             imrModule.wRect2 = wRect2
@@ -391,9 +386,7 @@ Public Class frmTranspCol
 
             Case TRACOL.Rect2LR
 
-                Dim x1Rect2, y1Rect2, x2Rect2, y2Rect2, wRect2sel, hRect2sel As Integer
-                x2Rect2 = xpb2im
-                y2Rect2 = ypb2im
+                Dim x1Rect2, y1Rect2, wRect2sel, hRect2sel As Integer
 
                 With PicshowNew(picmemid)
                     ' Corners may be clicked in either order. Example: first (10,5), then (3,8)
@@ -663,7 +656,7 @@ Public Class frmTranspCol
         Dim pic1widthOrg, pic1heightOrg As Integer
         Dim cX1wPb2, cY1wPb2, pb2ltwhWidth, pb2ltwhHeight As Integer
         Dim cX2wFrm, cY2wFrm, cX2wPb2, cY2wPb2 As Integer
-        Dim cX1imPb2, cY1imPb2, cX2imPb2, cY2imPb2 As Integer
+        Dim cX1imPb2, cY1imPb2 As Integer
 
         With PicshowNew(picmemid)
 
@@ -687,9 +680,7 @@ Public Class frmTranspCol
             cY2wPb2 = cY1wPb2 + pb2ltwhHeight - 1
 
             cX1imPb2 = cX1wPb2 - .pb1Left
-            cX2imPb2 = cX1imPb2 + pb2ltwhWidth - 1
             cY1imPb2 = cY1wPb2 - .pb1Top
-            cY2imPb2 = cY1imPb2 + pb2ltwhHeight - 1
 
             If (cX1wPb2 > cX1wFrm - 1) Then Exit Sub                '画像の左端がクライアント幅を超える場合には表示できない
             If (cX2wPb2 < 0) Then Exit Sub
@@ -767,16 +758,9 @@ Public Class frmTranspCol
         Dim imgw, imgh As Integer
         Dim dxim, dyim, wdsp, hdsp As Integer
         Dim scanDataOffset As Integer
-        Dim typefromc2ctype As Integer
 
         Dim argbTranspPb1 As BGRACOL
         Dim argbTranspPb1Im As BGRACOL
-
-        If (alt = TRACOL.FillatClick) Then
-            typefromc2ctype = 1
-        Else
-            typefromc2ctype = 0
-        End If
 
         dxim = xRect2
         dyim = yRect2
@@ -1179,7 +1163,6 @@ Public Class frmTranspCol
     Private Sub setValuesofRect2Setting(x1 As Integer, y1 As Integer, w As Integer, h As Integer)
 
         Dim pb1w, pb1h, pb2pbw, pb2ph, cb21LeftFrmLeft, cb21TopFrmTop As Integer
-        Dim x2, y2 As Integer
 
         With PicshowNew(picmemid)
             pb1w = .pb1.Image.Width
@@ -1223,9 +1206,6 @@ Public Class frmTranspCol
         If (h > pb1h - y1 - cb21TopFrmTop) Then
             h = pb1h - y1 - cb21TopFrmTop
         End If
-
-        x2 = x1 + w - 1
-        y2 = y1 + h - 1
 
         xRect2 = x1
         yRect2 = y1
@@ -1397,8 +1377,6 @@ Public Class frmTranspCol
         Dim aF() As Single = {3.0F, 3.0F}
         Dim af2() As Single
 
-        Dim pb1ZoomMin1div2 As Integer
-
         Dim x1p2, x2p2, y1p2, y2p2 As Integer
 
         af2 = aF
@@ -1411,7 +1389,6 @@ Public Class frmTranspCol
         pb1ZoomDiv2 = pb1zoom \ 2
         If (pb1zoom > 1) Then
             pb1zoom = pb1zoom
-            pb1ZoomMin1div2 = pb1zoom - 1
             If (x1 <= x2) Then
                 ' When zoomed in, the line runs through pixel centres, e.g. zoom 4 and x 5 gives
                 ' 20+2 = 22.
