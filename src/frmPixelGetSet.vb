@@ -357,10 +357,9 @@ Public Class frmPixelGetSet
                                 'NET2.0では左に限りなく-で、右に限りなく+であれば、NET2.0では0が使われる
                                 '面倒なので、負数に変換して処理。
 
-                                Dim Left1, Right1, Top1, Bottom1 As Integer
+                                Dim Left1, Right1 As Integer
                                 Dim dxy As Integer
                                 Dim Left2 As Integer = 0
-                                Dim Top2 As Integer = 0
                                 ' Extends the line through the first and second clicks to the
                                 ' image edges. Left1 is x where the line meets y=0: x1 - y1*dx/dy.
                                 ' Example: first (10,20), second (20,30) gives dx=dy=10 and
@@ -402,10 +401,9 @@ Public Class frmPixelGetSet
                                 'NET2.0では左に限りなく-で、右に限りなく+であれば、NET2.0では0が使われる
                                 '面倒なので、負数に変換して処理。
 
-                                Dim Left1, Right1, Top1, Bottom1 As Integer
+                                Dim Left1, Right1 As Integer
                                 Dim dxy As Integer
                                 Dim Right2 As Integer = 0
-                                Dim Bottom2 As Integer = 0
                                 ' Falling slope: Left1 is again x at y=0. If it lies past the
                                 ' right edge, the start is pinned to x=W-1 and Right2 is the y
                                 ' there.
@@ -633,7 +631,7 @@ Public Class frmPixelGetSet
     Public Sub imrDrawLineinPb1(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
         Dim grfx As System.Drawing.Graphics
         Dim i As Integer
-        Dim xf1, yf1, xf2, yf2, zoom, half_dot, zoom_m1 As Integer
+        Dim xf1, yf1, xf2, yf2, zoom, half_dot As Integer
         Dim pattern2() As Single
         Dim l1, t1, l2, t2 As Integer
 
@@ -647,7 +645,6 @@ Public Class frmPixelGetSet
         half_dot = zoom \ 2
         If zoom > 1 Then
             zoom = zoom
-            zoom_m1 = zoom - 1
             If x1 <= x2 Then
                 xf1 = x1 * zoom + half_dot
                 xf2 = x2 * zoom + half_dot
@@ -728,7 +725,7 @@ Public Class frmPixelGetSet
     Public Sub imrDraw2LinesinPb1(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal x3 As Integer, ByVal y3 As Integer, ByVal x4 As Integer, ByVal y4 As Integer)
         Dim grfx As System.Drawing.Graphics
         Dim i As Integer
-        Dim xf1, yf1, xf2, yf2, zoom, half_dot, zoom_m1 As Integer
+        Dim xf1, yf1, xf2, yf2, zoom, half_dot As Integer
         Dim pattern2() As Single
         Dim l1, t1, l2, t2 As Integer
         Dim xf3, yf3, xf4, yf4 As Integer
@@ -742,7 +739,6 @@ Public Class frmPixelGetSet
         half_dot = zoom \ 2
         If zoom > 1 Then
             zoom = zoom
-            zoom_m1 = zoom - 1
             xf1 = x1 * zoom + half_dot
             xf2 = x2 * zoom + half_dot
             yf1 = y1 * zoom + half_dot
