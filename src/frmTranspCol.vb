@@ -343,9 +343,6 @@ Public Class frmTranspCol
                         a As Integer, r As Integer, g As Integer, b As Integer, _
                         PointWasInTranspColPb As Boolean)
 
-        Dim i As Integer
-        Dim j As Integer
-
         ' The cursors are restored after the Select for every case, including Exit Select paths.
         Dim AMasterCursor As Cursor = frmImrMain.Cursor
         Dim APBCursor As Cursor = PicshowNew(picmemid).Cursor
@@ -376,9 +373,7 @@ Public Class frmTranspCol
 
                 xRect2first = xpb2im
                 yRect2first = ypb2im
-                j = 1
-                i = 1
-                Call setValuesofRect2Setting(xpb2im, ypb2im, j, i)
+                Call setValuesofRect2Setting(xpb2im, ypb2im, 1, 1)
                 transpColCase = TRACOL.Rect2LR
                 If (rbFill.Checked Or rbLine.Checked) Then
                     cbufpb2orgBackup()
@@ -896,16 +891,13 @@ Public Class frmTranspCol
         ' 0.
         If (alt = TRACOL.FillatClick And nudDelIsoArea.Value > 0) Then
             Dim d As Integer
-            Dim vallim As Integer
             With col2col_par
                 .rav = .rtar
                 .gav = .gtar
                 .bav = .btar
                 d = Math.Max(Math.Max(.rav, .gav), .bav)
-                vallim = d
-                d = vallim
-                .v1 = vallim
-                .v2 = vallim
+                .v1 = d
+                .v2 = d
                 .v3 = d
                 .v4 = d
                 .correl1 = 1024
@@ -975,11 +967,9 @@ Public Class frmTranspCol
     Private Sub cbufpb2orgBackup()
         Dim x As Integer
         If (cbufpb2orgON = False) Then
-            Dim pb2ImageOrg As Image
             Dim pb2ImageBack As Image
 
-            pb2ImageOrg = PicshowNew(picmemid).pb2(pb2id).Image
-            pb2ImageBack = pb2ImageOrg
+            pb2ImageBack = PicshowNew(picmemid).pb2(pb2id).Image
             x = pb2ImageBack.Width
             Dim h As Integer = pb2ImageBack.Height
             Dim sizbuf As Integer = x * h - 1
@@ -1241,7 +1231,6 @@ Public Class frmTranspCol
         Dim pt2 As Integer
 
         Dim aF() As Single = {3.0F, 3.0F}
-        Dim af2() As Single
 
         Dim pb1ZoomMin1div2 As Integer
 
@@ -1250,15 +1239,13 @@ Public Class frmTranspCol
         Dim x2, y2 As Integer
         Dim x1p2, x2p2, y1p2, y2p2 As Integer
 
-        af2 = aF
-        p2.DashPattern = af2
+        p2.DashPattern = aF
 
         x2 = x1 + w - 1
         y2 = y1 + h - 1
 
         Dim pb1zoom As Integer = PicshowNew(picmemid).pb1disp_zoom
         If (pb1zoom > 1) Then
-            pb1zoom = pb1zoom
             pb1ZoomMin1div2 = pb1zoom - 1
             ' When zoomed in, one image pixel covers zoom screen pixels. The far edge adds zoom-1
             ' to enclose the last pixel, e.g. zoom 3 and x2=4 gives 14.
@@ -1375,12 +1362,10 @@ Public Class frmTranspCol
         Dim p2 As Pen = New Pen(Color.DarkBlue, 1) '
 
         Dim aF() As Single = {3.0F, 3.0F}
-        Dim af2() As Single
 
         Dim x1p2, x2p2, y1p2, y2p2 As Integer
 
-        af2 = aF
-        p2.DashPattern = af2
+        p2.DashPattern = aF
         Dim pb1zoom As Integer
         Dim pb1ZoomDiv2 As Integer
         Dim xt1p2, xt2p2, yt1p2, yt2p2 As Integer
@@ -1388,7 +1373,6 @@ Public Class frmTranspCol
         pb1zoom = PicshowNew(picmemid).pb1disp_zoom
         pb1ZoomDiv2 = pb1zoom \ 2
         If (pb1zoom > 1) Then
-            pb1zoom = pb1zoom
             If (x1 <= x2) Then
                 ' When zoomed in, the line runs through pixel centres, e.g. zoom 4 and x 5 gives
                 ' 20+2 = 22.
