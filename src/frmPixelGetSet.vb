@@ -591,7 +591,6 @@ Public Class frmPixelGetSet
         ' Zoom above 1 enlarges each image pixel to zoom screen pixels. The far edge adds zoom-1
         ' to cover the whole last pixel: zoom 4 and x2=10 give xf2=43.
         If zoom > 1 Then
-            zoom = zoom
             half_dot = zoom - 1
             xf1 = x1 * zoom
             yf1 = y1 * zoom
@@ -644,7 +643,6 @@ Public Class frmPixelGetSet
         ' 1, to aim at the centre of an enlarged pixel.
         half_dot = zoom \ 2
         If zoom > 1 Then
-            zoom = zoom
             If x1 <= x2 Then
                 xf1 = x1 * zoom + half_dot
                 xf2 = x2 * zoom + half_dot
@@ -738,7 +736,6 @@ Public Class frmPixelGetSet
         zoom = imrModule.PicshowNew(picmemid).pb1disp_zoom
         half_dot = zoom \ 2
         If zoom > 1 Then
-            zoom = zoom
             xf1 = x1 * zoom + half_dot
             xf2 = x2 * zoom + half_dot
             yf1 = y1 * zoom + half_dot
