@@ -125,7 +125,7 @@ Public Class frmPixelGetSet
         nudAlpha(6) = nudAlpha7
         nudAlpha(7) = nudAlpha8
 
-        For i = 0 To 5
+        For i = 0 To NPENM2 - 1
             lblCol(i).BackColor = System.Drawing.Color.FromArgb(255, CInt(nudRed(i).Value), CInt(nudGreen(i).Value), CInt(nudBlue(i).Value))
         Next
         ' Pens 7 and 8 have no RGB, so their swatches show the alpha value as a grey level.
@@ -153,7 +153,7 @@ Public Class frmPixelGetSet
 
     Private Sub btnSelCol_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelCol.Click
         ' The alpha-only pens have no RGB, so the colour dialog does not apply to them.
-        If iColor >= 6 Then Exit Sub
+        If iColor >= NPENM2 Then Exit Sub
         If ColorDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Dim c As System.Drawing.Color = ColorDialog1.Color
             ' Setting these values raises nudRGBn_ValueChanged, which also selects this pen.
@@ -476,7 +476,7 @@ Public Class frmPixelGetSet
         Dim Alpha1 As Integer
         ' Alpha-only pens change transparency inside the rectangle between the first and second
         ' points and leave RGB untouched.
-        If iColor >= 6 Then 'i.e. iColor=6,7
+        If iColor >= NPENM2 Then 'i.e. iColor=6,7
             Alpha1 = CInt(nudAlpha(iColor).Value)
             imrGraphicModule.imrSetRectAlpha(image1, Alpha1, imrModule.xRect1First, imrModule.yRect1First, imrModule.xRect1Second, imrModule.yRect1Second, picmemid, 0)
         Else
@@ -497,7 +497,7 @@ Public Class frmPixelGetSet
         ' For alpha-only pens, RGB is zeroed and the b1/b2 flags go to imrGradateArea so it can
         ' treat that end as alpha only.
         DrawBGRA1.a = nudAlpha(iColor).Value
-        If iColor < 6 Then
+        If iColor < NPENM2 Then
             DrawBGRA1.r = nudRed(iColor).Value
             DrawBGRA1.g = nudGreen(iColor).Value
             DrawBGRA1.b = nudBlue(iColor).Value
@@ -511,7 +511,7 @@ Public Class frmPixelGetSet
         ' nudCol2 runs from 1 to 8, so icol2 is a pen index from 0 to 7.
         icol2 = nudCol2.Value - 1
         DrawBGRA2.a = nudAlpha(icol2).Value
-        If icol2 < 6 Then
+        If icol2 < NPENM2 Then
             DrawBGRA2.r = nudRed(icol2).Value
             DrawBGRA2.g = nudGreen(icol2).Value
             DrawBGRA2.b = nudBlue(icol2).Value
@@ -543,7 +543,7 @@ Public Class frmPixelGetSet
         Dim image1 As System.Drawing.Image = imrModule.PicshowNew(picmemid).pb1.Image
         Dim Alpha1 As Integer
         ' Alpha-only pens set transparency along the line. The other pens draw full BGRA.
-        If iColor >= 6 Then 'i.e. iColor=6,7
+        If iColor >= NPENM2 Then 'i.e. iColor=6,7
             Alpha1 = CInt(nudAlpha(iColor).Value)
             imrGraphicModule.imrSetLineAlpha(image1, Alpha1, imrModule.xRect1First, imrModule.yRect1First, imrModule.xRect1Second, imrModule.yRect1Second, picmemid)
         Else
@@ -564,7 +564,7 @@ Public Class frmPixelGetSet
         Dim colback As System.Drawing.Color
         Dim r0, g0, b0 As Integer
         ' Alpha-only pens have no colour, so blue is used for the preview.
-        If iColor >= 6 Then 'i.e. iColor=6,7
+        If iColor >= NPENM2 Then 'i.e. iColor=6,7
             r0 = 0
             g0 = 0
             b0 = 255
@@ -1143,7 +1143,7 @@ Public Class frmPixelGetSet
     Private Sub rbDrawPLA_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbPoint.CheckedChanged, rbLine.CheckedChanged, rbArea.CheckedChanged, rbGradation.CheckedChanged
         If rbColor(0) Is Nothing Then Exit Sub
         Dim i As Integer
-        For i = 0 To 7
+        For i = 0 To NPEN - 1
             rbColor(i).BackColor = Me.BackColor
         Next
         If rbPoint.Checked Then
@@ -1187,7 +1187,7 @@ Public Class frmPixelGetSet
     Private Sub nudCol2_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles nudCol2.ValueChanged
         If rbColor(0) Is Nothing Then Exit Sub
         Dim i As Integer
-        For i = 0 To 7
+        For i = 0 To NPEN - 1
             rbColor(i).BackColor = Me.BackColor
         Next
         rbGradation.Checked = True
