@@ -748,13 +748,13 @@ Public Class frmTranspCol
         Dim bmpscan0 As IntPtr
         Dim bmp As Bitmap
         Dim x As Integer
-        Dim X0 As Integer
+        Dim y As Integer
         Dim imin1 As Integer
         Dim imgw, imgh As Integer
         Dim dxim, dyim, wdsp, hdsp As Integer
         Dim scanDataOffset As Integer
 
-        Dim argbTranspPb1 As BGRACOL
+        Dim argbTranspROI As BGRACOL
         Dim argbTranspPb1Im As BGRACOL
 
         dxim = xRect2
@@ -767,9 +767,9 @@ Public Class frmTranspCol
 
         ' Click in ROI coordinates, e.g. ROI at (50,30) and click (57,34) gives (7,4).
         x = ximclick - dxim
-        X0 = yimclick - dyim
+        y = yimclick - dyim
 
-        'xとX0は透過させたい画像のクリック点座標からROI座標に変換した座標
+        'xとyは透過させたい画像のクリック点座標からROI座標に変換した座標
 
         imin1 = wdsp * hdsp - 1
 
@@ -877,7 +877,7 @@ Public Class frmTranspCol
             End If
 
             .xclick = x
-            .yclick = X0
+            .yclick = y
         End With
 
         ' imrCol2Col reads the ROI's current pixels from the undo entry that cbufpb2roiBackup made
@@ -929,7 +929,7 @@ Public Class frmTranspCol
         End With
         Call bmpdatafromcbuf(bmpscan0, scanDataOffset, _
                              imgw, dxim, dyim, wdsp, hdsp, _
-                             cbuf1roi2sec, argbTranspPb1)
+                             cbuf1roi2sec, argbTranspROI)
         bmp.UnlockBits(bmpdata)
 
         With cbuf1roi2sec
@@ -943,8 +943,8 @@ Public Class frmTranspCol
         ' The previous value is kept in argbTranspC2CBackup.
         With PicshowNew(picmemid)
             argbTranspC2CBackup = .argbTranspPb2(pb2id)
-            If (argbTranspPb1.a < .argbTranspPb2(pb2id).a) Then
-                .argbTranspPb2(pb2id) = argbTranspPb1
+            If (argbTranspROI.a < .argbTranspPb2(pb2id).a) Then
+                .argbTranspPb2(pb2id) = argbTranspROI
             End If
         End With
 
@@ -1081,7 +1081,7 @@ Public Class frmTranspCol
             Dim scanDataOffset As Integer
             Dim imgw, imgh As Integer
             Dim rectimg As Rectangle
-            Dim argbTranspPb1 As BGRACOL
+            Dim argbTranspROI As BGRACOL
 
             bmp = PicshowNew(picmemid).pb2(pb2id).Image
             imgw = bmp.Width
@@ -1103,7 +1103,7 @@ Public Class frmTranspCol
                                      imgw, .x, .y, _
                                      .w, .h, _
                                      .buf, _
-                                     argbTranspPb1)
+                                     argbTranspROI)
             End With
             If (pb2id = 0) Then
                 With cbuf2roi(cbuf2roiLast)
@@ -1121,8 +1121,8 @@ Public Class frmTranspCol
             bmp.UnlockBits(bmpdata)
 
             '透過色nudAt.Valueは変化させてはならない
-            If (PicshowNew(picmemid).argbTranspPb2(pb2id).a > argbTranspPb1.a) Then
-                PicshowNew(picmemid).argbTranspPb2(pb2id) = argbTranspPb1
+            If (PicshowNew(picmemid).argbTranspPb2(pb2id).a > argbTranspROI.a) Then
+                PicshowNew(picmemid).argbTranspPb2(pb2id) = argbTranspROI
             End If
 
             ' Step back one slot with wrap, e.g. from 0 to 2, so the next undo takes the entry
@@ -1232,7 +1232,7 @@ Public Class frmTranspCol
 
         Dim aF() As Single = {3.0F, 3.0F}
 
-        Dim pb1ZoomMin1div2 As Integer
+        Dim pb1ZoomMin1 As Integer
 
         Dim pt1p2 As Integer
         Dim pt2p2 As Integer
@@ -1246,13 +1246,13 @@ Public Class frmTranspCol
 
         Dim pb1zoom As Integer = PicshowNew(picmemid).pb1disp_zoom
         If (pb1zoom > 1) Then
-            pb1ZoomMin1div2 = pb1zoom - 1
+            pb1ZoomMin1 = pb1zoom - 1
             ' When zoomed in, one image pixel covers zoom screen pixels. The far edge adds zoom-1
             ' to enclose the last pixel, e.g. zoom 3 and x2=4 gives 14.
             pt1 = x1 * pb1zoom
             pt2 = y1 * pb1zoom
-            pt1p2 = x2 * pb1zoom + pb1ZoomMin1div2
-            pt2p2 = y2 * pb1zoom + pb1ZoomMin1div2
+            pt1p2 = x2 * pb1zoom + pb1ZoomMin1
+            pt2p2 = y2 * pb1zoom + pb1ZoomMin1
         ElseIf (pb1zoom < 0) Then
             pb1zoom = -pb1zoom
             pt1 = x1 \ pb1zoom
