@@ -539,7 +539,7 @@ Public Class frmPixelGetSet
     End Sub
 
 
-    Private Sub drawLine(ByVal x1 As Integer, ByVal y1 As Integer, ByVal w As Integer, ByVal h As Integer)
+    Private Sub drawLine(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
         Dim image1 As System.Drawing.Image = imrModule.PicshowNew(picmemid).pb1.Image
         Dim Alpha1 As Integer
         ' Alpha-only pens set transparency along the line. The other pens draw full BGRA.
@@ -586,16 +586,16 @@ Public Class frmPixelGetSet
         x2 = x1 + (w - 1)
         y2 = y1 + (h - 1)
         Dim grfx As System.Drawing.Graphics
-        Dim xf1, yf1, xf2, yf2, half_dot, zoom As Integer
+        Dim xf1, yf1, xf2, yf2, zoom_m1, zoom As Integer
         zoom = imrModule.PicshowNew(picmemid).pb1disp_zoom
         ' Zoom above 1 enlarges each image pixel to zoom screen pixels. The far edge adds zoom-1
         ' to cover the whole last pixel: zoom 4 and x2=10 give xf2=43.
         If zoom > 1 Then
-            half_dot = zoom - 1
+            zoom_m1 = zoom - 1
             xf1 = x1 * zoom
             yf1 = y1 * zoom
-            xf2 = x2 * zoom + half_dot
-            yf2 = y2 * zoom + half_dot
+            xf2 = x2 * zoom + zoom_m1
+            yf2 = y2 * zoom + zoom_m1
         ElseIf zoom < 0 Then
             zoom = -zoom
             xf1 = x1 \ zoom
@@ -689,23 +689,23 @@ Public Class frmPixelGetSet
             For i = 1 To .pb2Zordernum - 1
                 Dim pb2id As Integer = .pb2Zorder2pb2id(i)
                 If pb2id >= 0 Then
-                    Dim wTmp As Integer
-                    Dim hTmp As Integer
-                    wTmp = .pb2ltwh(pb2id).Left
-                    hTmp = .pb2ltwh(pb2id).Top
+                    Dim pb2offx As Integer
+                    Dim pb2offy As Integer
+                    pb2offx = .pb2ltwh(pb2id).Left
+                    pb2offy = .pb2ltwh(pb2id).Top
                     ' Only a negative offset of the overlay is applied. A positive one is taken as
                     ' 0.
-                    If wTmp > 0 Then
-                        wTmp = 0
+                    If pb2offx > 0 Then
+                        pb2offx = 0
                     End If
-                    If hTmp > 0 Then
-                        hTmp = 0
+                    If pb2offy > 0 Then
+                        pb2offy = 0
                     End If
 
-                    l1 = xf1 - .pb2inpb1(pb2id).Left + wTmp
-                    t1 = yf1 - .pb2inpb1(pb2id).Top + hTmp
-                    l2 = xf2 - .pb2inpb1(pb2id).Left + wTmp
-                    t2 = yf2 - .pb2inpb1(pb2id).Top + hTmp
+                    l1 = xf1 - .pb2inpb1(pb2id).Left + pb2offx
+                    t1 = yf1 - .pb2inpb1(pb2id).Top + pb2offy
+                    l2 = xf2 - .pb2inpb1(pb2id).Left + pb2offx
+                    t2 = yf2 - .pb2inpb1(pb2id).Top + pb2offy
                     .pb2(pb2id).Refresh()
                     grfx = .pb2(pb2id).CreateGraphics
                     grfx.DrawLine(penback, l1, t1, l2, t2)
@@ -792,25 +792,25 @@ Public Class frmPixelGetSet
             For i = 1 To .pb2Zordernum - 1
                 Dim pb2id As Integer = .pb2Zorder2pb2id(i)
                 If pb2id >= 0 Then
-                    Dim wTmp As Integer
-                    Dim hTmp As Integer
-                    wTmp = .pb2ltwh(pb2id).Left
-                    hTmp = .pb2ltwh(pb2id).Top
-                    If wTmp > 0 Then
-                        wTmp = 0
+                    Dim pb2offx As Integer
+                    Dim pb2offy As Integer
+                    pb2offx = .pb2ltwh(pb2id).Left
+                    pb2offy = .pb2ltwh(pb2id).Top
+                    If pb2offx > 0 Then
+                        pb2offx = 0
                     End If
-                    If hTmp > 0 Then
-                        hTmp = 0
+                    If pb2offy > 0 Then
+                        pb2offy = 0
                     End If
 
-                    l1 = xf1 - .pb2inpb1(pb2id).Left + wTmp
-                    t1 = yf1 - .pb2inpb1(pb2id).Top + hTmp
-                    l2 = xf2 - .pb2inpb1(pb2id).Left + wTmp
-                    t2 = yf2 - .pb2inpb1(pb2id).Top + hTmp
-                    l3 = xf3 - .pb2inpb1(pb2id).Left + wTmp
-                    t3 = yf3 - .pb2inpb1(pb2id).Top + hTmp
-                    l4 = xf4 - .pb2inpb1(pb2id).Left + wTmp
-                    t4 = yf4 - .pb2inpb1(pb2id).Top + hTmp
+                    l1 = xf1 - .pb2inpb1(pb2id).Left + pb2offx
+                    t1 = yf1 - .pb2inpb1(pb2id).Top + pb2offy
+                    l2 = xf2 - .pb2inpb1(pb2id).Left + pb2offx
+                    t2 = yf2 - .pb2inpb1(pb2id).Top + pb2offy
+                    l3 = xf3 - .pb2inpb1(pb2id).Left + pb2offx
+                    t3 = yf3 - .pb2inpb1(pb2id).Top + pb2offy
+                    l4 = xf4 - .pb2inpb1(pb2id).Left + pb2offx
+                    t4 = yf4 - .pb2inpb1(pb2id).Top + pb2offy
                     grfx = .pb2(pb2id).CreateGraphics
                     grfx.DrawLine(penback, l1, t1, l2, t2)
                     grfx.DrawLine(penfore, l1, t1, l2, t2)
