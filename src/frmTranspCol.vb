@@ -650,7 +650,7 @@ Public Class frmTranspCol
         Dim cX1wFrm, cY1wFrm, ximStart, yimStart As Integer
         Dim pic1widthOrg, pic1heightOrg As Integer
         Dim cX1wPb2, cY1wPb2, pb2ltwhWidth, pb2ltwhHeight As Integer
-        Dim cX2wFrm, cY2wFrm, cX2wPb2, cY2wPb2 As Integer
+        Dim ximEnd, yimEnd, cX2wPb2, cY2wPb2 As Integer
         Dim cX1imPb2, cY1imPb2 As Integer
 
         With PicshowNew(picmemid)
@@ -699,17 +699,17 @@ Public Class frmTranspCol
                 yimStart = 0
             End If
             If (cX2wPb2 > cX1wFrm - 1) Then cX2wPb2 = cX1wFrm - 1
-            cX2wFrm = .ximfromzoom(cX2wPb2) - .ximfromzoom(cX1wPb2)
+            ximEnd = .ximfromzoom(cX2wPb2) - .ximfromzoom(cX1wPb2)
             If (cY2wPb2 > cY1wFrm - 1) Then cY2wPb2 = cY1wFrm - 1
-            cY2wFrm = .yimfromzoom(cY2wPb2) - .yimfromzoom(cY1wPb2)
+            yimEnd = .yimfromzoom(cY2wPb2) - .yimfromzoom(cY1wPb2)
 
         End With
 
         tbxywhRect2_exit = True
         tbxRect2.Text = ximStart.ToString
         tbyRect2.Text = yimStart.ToString
-        tbwRect2.Text = Str(cX2wFrm - ximStart + 1)
-        tbhRect2.Text = Str(cY2wFrm - yimStart + 1)
+        tbwRect2.Text = Str(ximEnd - ximStart + 1)
+        tbhRect2.Text = Str(yimEnd - yimStart + 1)
         Call setValuesofRect2Setting(Val(Me.tbxRect2.Text), Val(Me.tbyRect2.Text), Val(Me.tbwRect2.Text), Val(Me.tbhRect2.Text))
         xRect2SSI = xRect2
         yRect2SSI = yRect2
@@ -1220,7 +1220,7 @@ Public Class frmTranspCol
     Sub imrDrawRect2Pb2(x1 As Integer, y1 As Integer, w As Integer, h As Integer)
 
         '画像座標（左上隅(0,0)）
-        Dim pb2id_0base As Integer  'pb2がpb2zorderの中で持つZorder値
+        Dim zorderPb2 As Integer  'pb2がpb2zorderの中で持つZorder値
         Dim g As Graphics
         Dim z As Integer
 
@@ -1287,8 +1287,8 @@ Public Class frmTranspCol
             End If
 
             ' The loop starts at this box's own Z position and goes to the top.
-            pb2id_0base = .pb2ZorderfromPb2id(pb2id)
-            For z = pb2id_0base To .pb2Zordernum - 1
+            zorderPb2 = .pb2ZorderfromPb2id(pb2id)
+            For z = zorderPb2 To .pb2Zordernum - 1
 
                 Dim pb2idz As Integer = .pb2Zorder2pb2id(z)
                 If (pb2idz < 0) Then Continue For
@@ -1354,7 +1354,7 @@ Public Class frmTranspCol
     Sub imrDrawLineinPb2(x1 As Integer, y1 As Integer, x2 As Integer, y2 As Integer)
 
         '画像座標（左上隅(0,0)）
-        Dim pb2id_0base As Integer  'pb2がpb2zorderの中で持つZ-order値
+        Dim zorderPb2 As Integer  'pb2がpb2zorderの中で持つZ-order値
         Dim g As Graphics
         Dim z As Integer
 
@@ -1421,8 +1421,8 @@ Public Class frmTranspCol
                 End With
             End If
 
-            pb2id_0base = .pb2ZorderfromPb2id(pb2id)
-            For z = pb2id_0base To .pb2Zordernum - 1
+            zorderPb2 = .pb2ZorderfromPb2id(pb2id)
+            For z = zorderPb2 To .pb2Zordernum - 1
                 Dim pb2idz As Integer = .pb2Zorder2pb2id(z)
                 If (pb2idz < 0) Then Continue For
                 Dim pb2offx As Integer = .pb2ltwh(pb2idz).Left  '<0の時には頭が欠けている
