@@ -125,7 +125,7 @@ Public Class frmPixelGetSet
         nudAlpha(6) = nudAlpha7
         nudAlpha(7) = nudAlpha8
 
-        For i = 0 To 5
+        For i = 0 To NPENM2 - 1
             lblCol(i).BackColor = System.Drawing.Color.FromArgb(255, CInt(nudRed(i).Value), CInt(nudGreen(i).Value), CInt(nudBlue(i).Value))
         Next
         ' Pens 7 and 8 have no RGB, so their swatches show the alpha value as a grey level.
@@ -153,7 +153,7 @@ Public Class frmPixelGetSet
 
     Private Sub btnSelCol_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelCol.Click
         ' The alpha-only pens have no RGB, so the colour dialog does not apply to them.
-        If iColor >= 6 Then Exit Sub
+        If iColor >= NPENM2 Then Exit Sub
         If ColorDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Dim c As System.Drawing.Color = ColorDialog1.Color
             ' Setting these values raises nudRGBn_ValueChanged, which also selects this pen.
@@ -357,10 +357,9 @@ Public Class frmPixelGetSet
                                 'NET2.0では左に限りなく-で、右に限りなく+であれば、NET2.0では0が使われる
                                 '面倒なので、負数に変換して処理。
 
-                                Dim Left1, Right1, Top1, Bottom1 As Integer
+                                Dim Left1, Right1 As Integer
                                 Dim dxy As Integer
                                 Dim Left2 As Integer = 0
-                                Dim Top2 As Integer = 0
                                 ' Extends the line through the first and second clicks to the
                                 ' image edges. Left1 is x where the line meets y=0: x1 - y1*dx/dy.
                                 ' Example: first (10,20), second (20,30) gives dx=dy=10 and
@@ -402,10 +401,9 @@ Public Class frmPixelGetSet
                                 'NET2.0では左に限りなく-で、右に限りなく+であれば、NET2.0では0が使われる
                                 '面倒なので、負数に変換して処理。
 
-                                Dim Left1, Right1, Top1, Bottom1 As Integer
+                                Dim Left1, Right1 As Integer
                                 Dim dxy As Integer
                                 Dim Right2 As Integer = 0
-                                Dim Bottom2 As Integer = 0
                                 ' Falling slope: Left1 is again x at y=0. If it lies past the
                                 ' right edge, the start is pinned to x=W-1 and Right2 is the y
                                 ' there.
@@ -478,7 +476,7 @@ Public Class frmPixelGetSet
         Dim Alpha1 As Integer
         ' Alpha-only pens change transparency inside the rectangle between the first and second
         ' points and leave RGB untouched.
-        If iColor >= 6 Then 'i.e. iColor=6,7
+        If iColor >= NPENM2 Then 'i.e. iColor=6,7
             Alpha1 = CInt(nudAlpha(iColor).Value)
             imrGraphicModule.imrSetRectAlpha(image1, Alpha1, imrModule.xRect1First, imrModule.yRect1First, imrModule.xRect1Second, imrModule.yRect1Second, picmemid, 0)
         Else
@@ -499,7 +497,7 @@ Public Class frmPixelGetSet
         ' For alpha-only pens, RGB is zeroed and the b1/b2 flags go to imrGradateArea so it can
         ' treat that end as alpha only.
         DrawBGRA1.a = nudAlpha(iColor).Value
-        If iColor < 6 Then
+        If iColor < NPENM2 Then
             DrawBGRA1.r = nudRed(iColor).Value
             DrawBGRA1.g = nudGreen(iColor).Value
             DrawBGRA1.b = nudBlue(iColor).Value
@@ -513,7 +511,7 @@ Public Class frmPixelGetSet
         ' nudCol2 runs from 1 to 8, so icol2 is a pen index from 0 to 7.
         icol2 = nudCol2.Value - 1
         DrawBGRA2.a = nudAlpha(icol2).Value
-        If icol2 < 6 Then
+        If icol2 < NPENM2 Then
             DrawBGRA2.r = nudRed(icol2).Value
             DrawBGRA2.g = nudGreen(icol2).Value
             DrawBGRA2.b = nudBlue(icol2).Value
@@ -541,11 +539,11 @@ Public Class frmPixelGetSet
     End Sub
 
 
-    Private Sub drawLine(ByVal x1 As Integer, ByVal y1 As Integer, ByVal w As Integer, ByVal h As Integer)
+    Private Sub drawLine(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
         Dim image1 As System.Drawing.Image = imrModule.PicshowNew(picmemid).pb1.Image
         Dim Alpha1 As Integer
         ' Alpha-only pens set transparency along the line. The other pens draw full BGRA.
-        If iColor >= 6 Then 'i.e. iColor=6,7
+        If iColor >= NPENM2 Then 'i.e. iColor=6,7
             Alpha1 = CInt(nudAlpha(iColor).Value)
             imrGraphicModule.imrSetLineAlpha(image1, Alpha1, imrModule.xRect1First, imrModule.yRect1First, imrModule.xRect1Second, imrModule.yRect1Second, picmemid)
         Else
@@ -566,7 +564,7 @@ Public Class frmPixelGetSet
         Dim colback As System.Drawing.Color
         Dim r0, g0, b0 As Integer
         ' Alpha-only pens have no colour, so blue is used for the preview.
-        If iColor >= 6 Then 'i.e. iColor=6,7
+        If iColor >= NPENM2 Then 'i.e. iColor=6,7
             r0 = 0
             g0 = 0
             b0 = 255
@@ -588,17 +586,16 @@ Public Class frmPixelGetSet
         x2 = x1 + (w - 1)
         y2 = y1 + (h - 1)
         Dim grfx As System.Drawing.Graphics
-        Dim xf1, yf1, xf2, yf2, half_dot, zoom As Integer
+        Dim xf1, yf1, xf2, yf2, zoom_m1, zoom As Integer
         zoom = imrModule.PicshowNew(picmemid).pb1disp_zoom
         ' Zoom above 1 enlarges each image pixel to zoom screen pixels. The far edge adds zoom-1
         ' to cover the whole last pixel: zoom 4 and x2=10 give xf2=43.
         If zoom > 1 Then
-            zoom = zoom
-            half_dot = zoom - 1
+            zoom_m1 = zoom - 1
             xf1 = x1 * zoom
             yf1 = y1 * zoom
-            xf2 = x2 * zoom + half_dot
-            yf2 = y2 * zoom + half_dot
+            xf2 = x2 * zoom + zoom_m1
+            yf2 = y2 * zoom + zoom_m1
         ElseIf zoom < 0 Then
             zoom = -zoom
             xf1 = x1 \ zoom
@@ -633,7 +630,7 @@ Public Class frmPixelGetSet
     Public Sub imrDrawLineinPb1(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
         Dim grfx As System.Drawing.Graphics
         Dim i As Integer
-        Dim xf1, yf1, xf2, yf2, zoom, half_dot, zoom_m1 As Integer
+        Dim xf1, yf1, xf2, yf2, zoom, half_dot As Integer
         Dim pattern2() As Single
         Dim l1, t1, l2, t2 As Integer
 
@@ -646,8 +643,6 @@ Public Class frmPixelGetSet
         ' 1, to aim at the centre of an enlarged pixel.
         half_dot = zoom \ 2
         If zoom > 1 Then
-            zoom = zoom
-            zoom_m1 = zoom - 1
             If x1 <= x2 Then
                 xf1 = x1 * zoom + half_dot
                 xf2 = x2 * zoom + half_dot
@@ -694,23 +689,23 @@ Public Class frmPixelGetSet
             For i = 1 To .pb2Zordernum - 1
                 Dim pb2id As Integer = .pb2Zorder2pb2id(i)
                 If pb2id >= 0 Then
-                    Dim wTmp As Integer
-                    Dim hTmp As Integer
-                    wTmp = .pb2ltwh(pb2id).Left
-                    hTmp = .pb2ltwh(pb2id).Top
+                    Dim pb2offx As Integer
+                    Dim pb2offy As Integer
+                    pb2offx = .pb2ltwh(pb2id).Left
+                    pb2offy = .pb2ltwh(pb2id).Top
                     ' Only a negative offset of the overlay is applied. A positive one is taken as
                     ' 0.
-                    If wTmp > 0 Then
-                        wTmp = 0
+                    If pb2offx > 0 Then
+                        pb2offx = 0
                     End If
-                    If hTmp > 0 Then
-                        hTmp = 0
+                    If pb2offy > 0 Then
+                        pb2offy = 0
                     End If
 
-                    l1 = xf1 - .pb2inpb1(pb2id).Left + wTmp
-                    t1 = yf1 - .pb2inpb1(pb2id).Top + hTmp
-                    l2 = xf2 - .pb2inpb1(pb2id).Left + wTmp
-                    t2 = yf2 - .pb2inpb1(pb2id).Top + hTmp
+                    l1 = xf1 - .pb2inpb1(pb2id).Left + pb2offx
+                    t1 = yf1 - .pb2inpb1(pb2id).Top + pb2offy
+                    l2 = xf2 - .pb2inpb1(pb2id).Left + pb2offx
+                    t2 = yf2 - .pb2inpb1(pb2id).Top + pb2offy
                     .pb2(pb2id).Refresh()
                     grfx = .pb2(pb2id).CreateGraphics
                     grfx.DrawLine(penback, l1, t1, l2, t2)
@@ -728,7 +723,7 @@ Public Class frmPixelGetSet
     Public Sub imrDraw2LinesinPb1(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal x3 As Integer, ByVal y3 As Integer, ByVal x4 As Integer, ByVal y4 As Integer)
         Dim grfx As System.Drawing.Graphics
         Dim i As Integer
-        Dim xf1, yf1, xf2, yf2, zoom, half_dot, zoom_m1 As Integer
+        Dim xf1, yf1, xf2, yf2, zoom, half_dot As Integer
         Dim pattern2() As Single
         Dim l1, t1, l2, t2 As Integer
         Dim xf3, yf3, xf4, yf4 As Integer
@@ -741,8 +736,6 @@ Public Class frmPixelGetSet
         zoom = imrModule.PicshowNew(picmemid).pb1disp_zoom
         half_dot = zoom \ 2
         If zoom > 1 Then
-            zoom = zoom
-            zoom_m1 = zoom - 1
             xf1 = x1 * zoom + half_dot
             xf2 = x2 * zoom + half_dot
             yf1 = y1 * zoom + half_dot
@@ -799,25 +792,25 @@ Public Class frmPixelGetSet
             For i = 1 To .pb2Zordernum - 1
                 Dim pb2id As Integer = .pb2Zorder2pb2id(i)
                 If pb2id >= 0 Then
-                    Dim wTmp As Integer
-                    Dim hTmp As Integer
-                    wTmp = .pb2ltwh(pb2id).Left
-                    hTmp = .pb2ltwh(pb2id).Top
-                    If wTmp > 0 Then
-                        wTmp = 0
+                    Dim pb2offx As Integer
+                    Dim pb2offy As Integer
+                    pb2offx = .pb2ltwh(pb2id).Left
+                    pb2offy = .pb2ltwh(pb2id).Top
+                    If pb2offx > 0 Then
+                        pb2offx = 0
                     End If
-                    If hTmp > 0 Then
-                        hTmp = 0
+                    If pb2offy > 0 Then
+                        pb2offy = 0
                     End If
 
-                    l1 = xf1 - .pb2inpb1(pb2id).Left + wTmp
-                    t1 = yf1 - .pb2inpb1(pb2id).Top + hTmp
-                    l2 = xf2 - .pb2inpb1(pb2id).Left + wTmp
-                    t2 = yf2 - .pb2inpb1(pb2id).Top + hTmp
-                    l3 = xf3 - .pb2inpb1(pb2id).Left + wTmp
-                    t3 = yf3 - .pb2inpb1(pb2id).Top + hTmp
-                    l4 = xf4 - .pb2inpb1(pb2id).Left + wTmp
-                    t4 = yf4 - .pb2inpb1(pb2id).Top + hTmp
+                    l1 = xf1 - .pb2inpb1(pb2id).Left + pb2offx
+                    t1 = yf1 - .pb2inpb1(pb2id).Top + pb2offy
+                    l2 = xf2 - .pb2inpb1(pb2id).Left + pb2offx
+                    t2 = yf2 - .pb2inpb1(pb2id).Top + pb2offy
+                    l3 = xf3 - .pb2inpb1(pb2id).Left + pb2offx
+                    t3 = yf3 - .pb2inpb1(pb2id).Top + pb2offy
+                    l4 = xf4 - .pb2inpb1(pb2id).Left + pb2offx
+                    t4 = yf4 - .pb2inpb1(pb2id).Top + pb2offy
                     grfx = .pb2(pb2id).CreateGraphics
                     grfx.DrawLine(penback, l1, t1, l2, t2)
                     grfx.DrawLine(penfore, l1, t1, l2, t2)
@@ -1150,7 +1143,7 @@ Public Class frmPixelGetSet
     Private Sub rbDrawPLA_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbPoint.CheckedChanged, rbLine.CheckedChanged, rbArea.CheckedChanged, rbGradation.CheckedChanged
         If rbColor(0) Is Nothing Then Exit Sub
         Dim i As Integer
-        For i = 0 To 7
+        For i = 0 To NPEN - 1
             rbColor(i).BackColor = Me.BackColor
         Next
         If rbPoint.Checked Then
@@ -1194,7 +1187,7 @@ Public Class frmPixelGetSet
     Private Sub nudCol2_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles nudCol2.ValueChanged
         If rbColor(0) Is Nothing Then Exit Sub
         Dim i As Integer
-        For i = 0 To 7
+        For i = 0 To NPEN - 1
             rbColor(i).BackColor = Me.BackColor
         Next
         rbGradation.Checked = True

@@ -92,15 +92,10 @@ Public Class frmTranspCol
 
         With PicshowNew(picmemid)
             Dim x1Rect2, y1Rect2, wRect2, hRect2 As Integer
-            Dim bmp As Bitmap
-            Dim x2Rect2, y2Rect2 As Integer
             x1Rect2 = 0
             y1Rect2 = 0
             wRect2 = .pb2(pb2id).Image.Width
             hRect2 = .pb2(pb2id).Image.Height
-            bmp = .pb2(pb2id).Image
-            x2Rect2 = x1Rect2 + wRect2 - 1
-            y2Rect2 = y1Rect2 + hRect2 - 1
             xRect2 = x1Rect2
             yRect2 = y1Rect2
             imrModule.wRect2 = wRect2
@@ -348,9 +343,6 @@ Public Class frmTranspCol
                         a As Integer, r As Integer, g As Integer, b As Integer, _
                         PointWasInTranspColPb As Boolean)
 
-        Dim i As Integer
-        Dim j As Integer
-
         ' The cursors are restored after the Select for every case, including Exit Select paths.
         Dim AMasterCursor As Cursor = frmImrMain.Cursor
         Dim APBCursor As Cursor = PicshowNew(picmemid).Cursor
@@ -381,9 +373,7 @@ Public Class frmTranspCol
 
                 xRect2first = xpb2im
                 yRect2first = ypb2im
-                j = 1
-                i = 1
-                Call setValuesofRect2Setting(xpb2im, ypb2im, j, i)
+                Call setValuesofRect2Setting(xpb2im, ypb2im, 1, 1)
                 transpColCase = TRACOL.Rect2LR
                 If (rbFill.Checked Or rbLine.Checked) Then
                     cbufpb2orgBackup()
@@ -391,9 +381,7 @@ Public Class frmTranspCol
 
             Case TRACOL.Rect2LR
 
-                Dim x1Rect2, y1Rect2, x2Rect2, y2Rect2, wRect2sel, hRect2sel As Integer
-                x2Rect2 = xpb2im
-                y2Rect2 = ypb2im
+                Dim x1Rect2, y1Rect2, wRect2sel, hRect2sel As Integer
 
                 With PicshowNew(picmemid)
                     ' Corners may be clicked in either order. Example: first (10,5), then (3,8)
@@ -662,8 +650,8 @@ Public Class frmTranspCol
         Dim cX1wFrm, cY1wFrm, ximStart, yimStart As Integer
         Dim pic1widthOrg, pic1heightOrg As Integer
         Dim cX1wPb2, cY1wPb2, pb2ltwhWidth, pb2ltwhHeight As Integer
-        Dim cX2wFrm, cY2wFrm, cX2wPb2, cY2wPb2 As Integer
-        Dim cX1imPb2, cY1imPb2, cX2imPb2, cY2imPb2 As Integer
+        Dim ximEnd, yimEnd, cX2wPb2, cY2wPb2 As Integer
+        Dim cX1imPb2, cY1imPb2 As Integer
 
         With PicshowNew(picmemid)
 
@@ -687,9 +675,7 @@ Public Class frmTranspCol
             cY2wPb2 = cY1wPb2 + pb2ltwhHeight - 1
 
             cX1imPb2 = cX1wPb2 - .pb1Left
-            cX2imPb2 = cX1imPb2 + pb2ltwhWidth - 1
             cY1imPb2 = cY1wPb2 - .pb1Top
-            cY2imPb2 = cY1imPb2 + pb2ltwhHeight - 1
 
             If (cX1wPb2 > cX1wFrm - 1) Then Exit Sub                '画像の左端がクライアント幅を超える場合には表示できない
             If (cX2wPb2 < 0) Then Exit Sub
@@ -713,17 +699,17 @@ Public Class frmTranspCol
                 yimStart = 0
             End If
             If (cX2wPb2 > cX1wFrm - 1) Then cX2wPb2 = cX1wFrm - 1
-            cX2wFrm = .ximfromzoom(cX2wPb2) - .ximfromzoom(cX1wPb2)
+            ximEnd = .ximfromzoom(cX2wPb2) - .ximfromzoom(cX1wPb2)
             If (cY2wPb2 > cY1wFrm - 1) Then cY2wPb2 = cY1wFrm - 1
-            cY2wFrm = .yimfromzoom(cY2wPb2) - .yimfromzoom(cY1wPb2)
+            yimEnd = .yimfromzoom(cY2wPb2) - .yimfromzoom(cY1wPb2)
 
         End With
 
         tbxywhRect2_exit = True
         tbxRect2.Text = ximStart.ToString
         tbyRect2.Text = yimStart.ToString
-        tbwRect2.Text = Str(cX2wFrm - ximStart + 1)
-        tbhRect2.Text = Str(cY2wFrm - yimStart + 1)
+        tbwRect2.Text = Str(ximEnd - ximStart + 1)
+        tbhRect2.Text = Str(yimEnd - yimStart + 1)
         Call setValuesofRect2Setting(Val(Me.tbxRect2.Text), Val(Me.tbyRect2.Text), Val(Me.tbwRect2.Text), Val(Me.tbhRect2.Text))
         xRect2SSI = xRect2
         yRect2SSI = yRect2
@@ -762,21 +748,14 @@ Public Class frmTranspCol
         Dim bmpscan0 As IntPtr
         Dim bmp As Bitmap
         Dim x As Integer
-        Dim X0 As Integer
+        Dim y As Integer
         Dim imin1 As Integer
         Dim imgw, imgh As Integer
         Dim dxim, dyim, wdsp, hdsp As Integer
         Dim scanDataOffset As Integer
-        Dim typefromc2ctype As Integer
 
-        Dim argbTranspPb1 As BGRACOL
+        Dim argbTranspROI As BGRACOL
         Dim argbTranspPb1Im As BGRACOL
-
-        If (alt = TRACOL.FillatClick) Then
-            typefromc2ctype = 1
-        Else
-            typefromc2ctype = 0
-        End If
 
         dxim = xRect2
         dyim = yRect2
@@ -788,9 +767,9 @@ Public Class frmTranspCol
 
         ' Click in ROI coordinates, e.g. ROI at (50,30) and click (57,34) gives (7,4).
         x = ximclick - dxim
-        X0 = yimclick - dyim
+        y = yimclick - dyim
 
-        'xとX0は透過させたい画像のクリック点座標からROI座標に変換した座標
+        'xとyは透過させたい画像のクリック点座標からROI座標に変換した座標
 
         imin1 = wdsp * hdsp - 1
 
@@ -898,7 +877,7 @@ Public Class frmTranspCol
             End If
 
             .xclick = x
-            .yclick = X0
+            .yclick = y
         End With
 
         ' imrCol2Col reads the ROI's current pixels from the undo entry that cbufpb2roiBackup made
@@ -912,16 +891,13 @@ Public Class frmTranspCol
         ' 0.
         If (alt = TRACOL.FillatClick And nudDelIsoArea.Value > 0) Then
             Dim d As Integer
-            Dim vallim As Integer
             With col2col_par
                 .rav = .rtar
                 .gav = .gtar
                 .bav = .btar
                 d = Math.Max(Math.Max(.rav, .gav), .bav)
-                vallim = d
-                d = vallim
-                .v1 = vallim
-                .v2 = vallim
+                .v1 = d
+                .v2 = d
                 .v3 = d
                 .v4 = d
                 .correl1 = 1024
@@ -953,7 +929,7 @@ Public Class frmTranspCol
         End With
         Call bmpdatafromcbuf(bmpscan0, scanDataOffset, _
                              imgw, dxim, dyim, wdsp, hdsp, _
-                             cbuf1roi2sec, argbTranspPb1)
+                             cbuf1roi2sec, argbTranspROI)
         bmp.UnlockBits(bmpdata)
 
         With cbuf1roi2sec
@@ -967,8 +943,8 @@ Public Class frmTranspCol
         ' The previous value is kept in argbTranspC2CBackup.
         With PicshowNew(picmemid)
             argbTranspC2CBackup = .argbTranspPb2(pb2id)
-            If (argbTranspPb1.a < .argbTranspPb2(pb2id).a) Then
-                .argbTranspPb2(pb2id) = argbTranspPb1
+            If (argbTranspROI.a < .argbTranspPb2(pb2id).a) Then
+                .argbTranspPb2(pb2id) = argbTranspROI
             End If
         End With
 
@@ -991,11 +967,9 @@ Public Class frmTranspCol
     Private Sub cbufpb2orgBackup()
         Dim x As Integer
         If (cbufpb2orgON = False) Then
-            Dim pb2ImageOrg As Image
             Dim pb2ImageBack As Image
 
-            pb2ImageOrg = PicshowNew(picmemid).pb2(pb2id).Image
-            pb2ImageBack = pb2ImageOrg
+            pb2ImageBack = PicshowNew(picmemid).pb2(pb2id).Image
             x = pb2ImageBack.Width
             Dim h As Integer = pb2ImageBack.Height
             Dim sizbuf As Integer = x * h - 1
@@ -1107,7 +1081,7 @@ Public Class frmTranspCol
             Dim scanDataOffset As Integer
             Dim imgw, imgh As Integer
             Dim rectimg As Rectangle
-            Dim argbTranspPb1 As BGRACOL
+            Dim argbTranspROI As BGRACOL
 
             bmp = PicshowNew(picmemid).pb2(pb2id).Image
             imgw = bmp.Width
@@ -1129,7 +1103,7 @@ Public Class frmTranspCol
                                      imgw, .x, .y, _
                                      .w, .h, _
                                      .buf, _
-                                     argbTranspPb1)
+                                     argbTranspROI)
             End With
             If (pb2id = 0) Then
                 With cbuf2roi(cbuf2roiLast)
@@ -1147,8 +1121,8 @@ Public Class frmTranspCol
             bmp.UnlockBits(bmpdata)
 
             '透過色nudAt.Valueは変化させてはならない
-            If (PicshowNew(picmemid).argbTranspPb2(pb2id).a > argbTranspPb1.a) Then
-                PicshowNew(picmemid).argbTranspPb2(pb2id) = argbTranspPb1
+            If (PicshowNew(picmemid).argbTranspPb2(pb2id).a > argbTranspROI.a) Then
+                PicshowNew(picmemid).argbTranspPb2(pb2id) = argbTranspROI
             End If
 
             ' Step back one slot with wrap, e.g. from 0 to 2, so the next undo takes the entry
@@ -1179,7 +1153,6 @@ Public Class frmTranspCol
     Private Sub setValuesofRect2Setting(x1 As Integer, y1 As Integer, w As Integer, h As Integer)
 
         Dim pb1w, pb1h, pb2pbw, pb2ph, cb21LeftFrmLeft, cb21TopFrmTop As Integer
-        Dim x2, y2 As Integer
 
         With PicshowNew(picmemid)
             pb1w = .pb1.Image.Width
@@ -1224,9 +1197,6 @@ Public Class frmTranspCol
             h = pb1h - y1 - cb21TopFrmTop
         End If
 
-        x2 = x1 + w - 1
-        y2 = y1 + h - 1
-
         xRect2 = x1
         yRect2 = y1
         wRect2 = w
@@ -1250,7 +1220,7 @@ Public Class frmTranspCol
     Sub imrDrawRect2Pb2(x1 As Integer, y1 As Integer, w As Integer, h As Integer)
 
         '画像座標（左上隅(0,0)）
-        Dim pb2id_0base As Integer  'pb2がpb2zorderの中で持つZorder値
+        Dim zorderPb2 As Integer  'pb2がpb2zorderの中で持つZorder値
         Dim g As Graphics
         Dim z As Integer
 
@@ -1261,31 +1231,28 @@ Public Class frmTranspCol
         Dim pt2 As Integer
 
         Dim aF() As Single = {3.0F, 3.0F}
-        Dim af2() As Single
 
-        Dim pb1ZoomMin1div2 As Integer
+        Dim pb1ZoomMin1 As Integer
 
         Dim pt1p2 As Integer
         Dim pt2p2 As Integer
         Dim x2, y2 As Integer
         Dim x1p2, x2p2, y1p2, y2p2 As Integer
 
-        af2 = aF
-        p2.DashPattern = af2
+        p2.DashPattern = aF
 
         x2 = x1 + w - 1
         y2 = y1 + h - 1
 
         Dim pb1zoom As Integer = PicshowNew(picmemid).pb1disp_zoom
         If (pb1zoom > 1) Then
-            pb1zoom = pb1zoom
-            pb1ZoomMin1div2 = pb1zoom - 1
+            pb1ZoomMin1 = pb1zoom - 1
             ' When zoomed in, one image pixel covers zoom screen pixels. The far edge adds zoom-1
             ' to enclose the last pixel, e.g. zoom 3 and x2=4 gives 14.
             pt1 = x1 * pb1zoom
             pt2 = y1 * pb1zoom
-            pt1p2 = x2 * pb1zoom + pb1ZoomMin1div2
-            pt2p2 = y2 * pb1zoom + pb1ZoomMin1div2
+            pt1p2 = x2 * pb1zoom + pb1ZoomMin1
+            pt2p2 = y2 * pb1zoom + pb1ZoomMin1
         ElseIf (pb1zoom < 0) Then
             pb1zoom = -pb1zoom
             pt1 = x1 \ pb1zoom
@@ -1320,8 +1287,8 @@ Public Class frmTranspCol
             End If
 
             ' The loop starts at this box's own Z position and goes to the top.
-            pb2id_0base = .pb2ZorderfromPb2id(pb2id)
-            For z = pb2id_0base To .pb2Zordernum - 1
+            zorderPb2 = .pb2ZorderfromPb2id(pb2id)
+            For z = zorderPb2 To .pb2Zordernum - 1
 
                 Dim pb2idz As Integer = .pb2Zorder2pb2id(z)
                 If (pb2idz < 0) Then Continue For
@@ -1387,7 +1354,7 @@ Public Class frmTranspCol
     Sub imrDrawLineinPb2(x1 As Integer, y1 As Integer, x2 As Integer, y2 As Integer)
 
         '画像座標（左上隅(0,0)）
-        Dim pb2id_0base As Integer  'pb2がpb2zorderの中で持つZ-order値
+        Dim zorderPb2 As Integer  'pb2がpb2zorderの中で持つZ-order値
         Dim g As Graphics
         Dim z As Integer
 
@@ -1395,14 +1362,10 @@ Public Class frmTranspCol
         Dim p2 As Pen = New Pen(Color.DarkBlue, 1) '
 
         Dim aF() As Single = {3.0F, 3.0F}
-        Dim af2() As Single
-
-        Dim pb1ZoomMin1div2 As Integer
 
         Dim x1p2, x2p2, y1p2, y2p2 As Integer
 
-        af2 = aF
-        p2.DashPattern = af2
+        p2.DashPattern = aF
         Dim pb1zoom As Integer
         Dim pb1ZoomDiv2 As Integer
         Dim xt1p2, xt2p2, yt1p2, yt2p2 As Integer
@@ -1410,8 +1373,6 @@ Public Class frmTranspCol
         pb1zoom = PicshowNew(picmemid).pb1disp_zoom
         pb1ZoomDiv2 = pb1zoom \ 2
         If (pb1zoom > 1) Then
-            pb1zoom = pb1zoom
-            pb1ZoomMin1div2 = pb1zoom - 1
             If (x1 <= x2) Then
                 ' When zoomed in, the line runs through pixel centres, e.g. zoom 4 and x 5 gives
                 ' 20+2 = 22.
@@ -1460,8 +1421,8 @@ Public Class frmTranspCol
                 End With
             End If
 
-            pb2id_0base = .pb2ZorderfromPb2id(pb2id)
-            For z = pb2id_0base To .pb2Zordernum - 1
+            zorderPb2 = .pb2ZorderfromPb2id(pb2id)
+            For z = zorderPb2 To .pb2Zordernum - 1
                 Dim pb2idz As Integer = .pb2Zorder2pb2id(z)
                 If (pb2idz < 0) Then Continue For
                 Dim pb2offx As Integer = .pb2ltwh(pb2idz).Left  '<0の時には頭が欠けている
