@@ -183,7 +183,7 @@ Partial Public Class frmImrMain
     End Function
 
     Private Sub btnPrefix_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPrefix.Click
-        Dim tmpfn, pathout, nfn As String
+        Dim tmpfn, nfn As String
         Dim wid, hei, i_mempos As Integer
 
         tmpfn = tbPrefix.Text
@@ -265,7 +265,6 @@ Partial Public Class frmImrMain
         Dim issaved, is_proclevel_ok As Boolean
         Dim isrenamed As Integer
         Dim same_fn_action As FNSAME
-        Dim overwrite_fn As Boolean
 
         If imrFileNameDialogOpen Then
             If cultureCur = "ja-JP" Then
@@ -441,7 +440,6 @@ Partial Public Class frmImrMain
 
                     Select Case same_fn_action
                         Case FNSAME.OverWriteNo
-                            overwrite_fn = False
                             is_proclevel_ok = False
 
                         Case FNSAME.ProcEnd
@@ -459,19 +457,15 @@ Partial Public Class frmImrMain
                             Next
                             GoTo DragDropEnd2
                         Case FNSAME.NotDefined
-                            overwrite_fn = False
                             is_proclevel_ok = True
                         Case FNSAME.AskAlways
-                            overwrite_fn = False
                             is_proclevel_ok = True
                         Case FNSAME.OverWriteYes
-                            overwrite_fn = True
                             is_proclevel_ok = True
                     End Select
 
                 Else
                     is_proclevel_ok = True
-                    overwrite_fn = True
                 End If
 
                 Select Case imProcType

@@ -260,7 +260,6 @@ Partial Public Class frmImrMain
             Dim dir As String
 
             '分岐点：picnumin = -1 (filename input)
-            Dim wpicid As Integer = Picnumnext
             retpsn = picnum2picmemid_get(Picnumnext)
             picmemid = retpsn
             If retpsn < 0 Then

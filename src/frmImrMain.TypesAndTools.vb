@@ -213,12 +213,6 @@ Partial Public Class frmImrMain
                 PicshowNew(idx1).Visible = True
                 PicshowNewLoaded(idx1) = 1
                 PicshowNew(idx1).picstate = 1
-                Dim ssmes As String
-                If (cultureCur = "ja-JP") Then      ' 08/12/24
-                    ssmes = "スクリーンキャプチャの画像です。大きさ: " & CStr(xdim) & "x" & CStr(ydim)
-                Else
-                    ssmes = "Screen Capture Image: " & CStr(xdim) & "x" & CStr(ydim)
-                End If
             End With
             ' Returns the new picture index. The menu handler uses it to put the capture name into
             ' tbImInFN.
@@ -371,7 +365,6 @@ Partial Public Class frmImrMain
         lblCol.BackColor = Color.FromArgb(255, rrr, ggg, bbb)
     End Sub
     Private Sub lblCol_BackColorChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblCol.BackColorChanged
-        Dim newone As Integer = 1
     End Sub
 
     Private Sub lblCol_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblCol.Click
