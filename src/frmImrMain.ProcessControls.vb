@@ -828,7 +828,7 @@ Partial Public Class frmImrMain
 
     Private Sub cbProcLevel_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbProcLevel.CheckedChanged
         Dim stp As String
-        ipp.cbproclevel = CType(Me.cbProcLevel.Checked, Boolean)
+        ipp.cbproclevel = Me.cbProcLevel.Checked
         stp = notate_imoutfn()
     End Sub
 
@@ -846,7 +846,7 @@ Partial Public Class frmImrMain
 
     Private Sub cbEdgeLevel_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbEdgeLevel.CheckedChanged
         Dim stp As String
-        ipp.cbedgelevel = CType(Me.cbEdgeLevel.Checked, Boolean)
+        ipp.cbedgelevel = Me.cbEdgeLevel.Checked
         stp = notate_imoutfn()
     End Sub
 

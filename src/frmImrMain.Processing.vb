@@ -626,9 +626,9 @@ moretonemapping:
                 limitout = uplmt
             End If
         End If
-        c1in = CDbl(limitin / 255)
+        c1in = limitin / 255
         c1out = 0 / 255
-        c4in = CDbl(limitout / 255)
+        c4in = limitout / 255
         c4out = 255 / 255
 
         lrate = 0.2
@@ -657,12 +657,12 @@ moretonemapping:
 
         ' The 20% limits give the inner points. They are nudged 2e-10 inside c1in and c4in so the
         ' order c1in < c2in < c3in < c4in always holds.
-        c2in = CDbl(limitin / 255)
+        c2in = limitin / 255
         If c2in < c1in + 0.0000000001 Then
             c2in = c1in + 0.0000000002
         End If
 
-        c3in = CDbl(limitout / 255)
+        c3in = limitout / 255
         If c3in > c4in - 0.0000000001 Then
             c3in = c4in - 0.0000000002
         End If
