@@ -568,7 +568,7 @@ Partial Public Class frmImrMain
         ext = fnExtension(fn)
 
         fn = fnDelExtension(fn) & "-" & wout & "x" & hout & "." & ext
-        picmem_out = picshowNewandRGB(fn, wout, hout, 3)
+        picmem_out = picshowNewandRGB(fn, wout, hout, PicSt.outputimage)
 
 
         If picmem_out >= 0 Then

@@ -493,7 +493,7 @@ Partial Public Class frmImrMain
         gpar.y2suppress = 128
         gpar.n1suppress = 10
         gpar.n2suppress = 60
-        gpar.ShadowType = 2
+        gpar.ShadowType = SHADOWYONLY
         gpar.sharpen = 2
         gpar.edgethresh = 8
         gpar.divforlap7x7 = 0

@@ -342,7 +342,7 @@ Partial Public Class frmImrMain
         m = 0
         ' Image windows use slots 0..20, and a slot counts as open when PicshowNewLoaded is above
         ' 0. n counts open windows and m the minimized ones among them.
-        For j = 0 To 20
+        For j = 0 To PICSHOWMAX
             If PicshowNewLoaded(j) > 0 Then
                 n = n + 1
                 If PicshowNew(j).WindowState = FormWindowState.Minimized Then
@@ -375,9 +375,9 @@ Partial Public Class frmImrMain
                 msgan = myMsgBox(msgtitle, msgbtn, msg)
             End If
             ' Only a result of 1 closes the windows; any other answer leaves them all open.
-            If msgan = 1 Then
+            If msgan = MsgBoxResult.Ok Then
                 ' Minimized windows are closed as well as displayed ones.
-                For k = 0 To 20
+                For k = 0 To PICSHOWMAX
                     If PicshowNewLoaded(k) > 0 Then
                         PicshowNew(k).Close()
                     End If

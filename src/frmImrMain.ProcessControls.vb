@@ -63,7 +63,7 @@ Partial Public Class frmImrMain
 
             ' The file is loaded into the reserved slot. A status different from memidin is a
             ' failure and is passed back to the caller as is.
-            statnum = picshowNewandRGB(fnin, Win, Hin, 4)
+            statnum = picshowNewandRGB(fnin, Win, Hin, PicSt.loadedimage)
             If statnum <> memidin Then
                 'memory error
                 Picmemid2Picnum(memidout) = -1
@@ -112,7 +112,7 @@ Partial Public Class frmImrMain
 
             ' The in-memory case opens a separate output window already sized to the limited Wn x
             ' Hn.
-            statnum = picshowNewandRGB(fnout, Wn, Hn, 3)
+            statnum = picshowNewandRGB(fnout, Wn, Hn, PicSt.outputimage)
             If statnum < 0 Then
                 Picmemid2Picnum(memidout) = -1
                 whitebalanceproccmd = statnum

@@ -280,7 +280,7 @@ Partial Public Class frmImrMain
             End If
 
             Dim wretx As Integer
-            wretx = picshowNewandRGB(fnin, Wim, Him, 4)
+            wretx = picshowNewandRGB(fnin, Wim, Him, PicSt.loadedimage)
             ' If the loader used a different slot or failed, the reserved one is released and the
             ' loader's result is passed back.
             If wretx = retpsn Then
@@ -323,7 +323,7 @@ Partial Public Class frmImrMain
                 Return -1
             End If
             Dim wretx As Integer
-            wretx = picshowNewandRGB(fnout, Wout, Hout, 3)
+            wretx = picshowNewandRGB(fnout, Wout, Hout, PicSt.outputimage)
             If wretx < 0 Then
                 Picmemid2Picnum(retpsn) = -1
                 Return wretx
@@ -451,11 +451,11 @@ retmpID:
             ' State 3 becomes 1. State 4 gets the output path as its save name. Any other state
             ' discards the viewer and returns -3.
             Select Case PicshowNew(retpsn).picstate
-                Case 3
-                    PicshowNew(retpsn).picstate = 1
+                Case PicSt.outputimage
+                    PicshowNew(retpsn).picstate = PicSt.procimage
                     PicshowNewLoaded(retpsn) = 1
                     ret = retpsn
-                Case 4
+                Case PicSt.loadedimage
                     PicshowNew(retpsn).RenamePathname2BeSaved(fnout, 1)
                     PicshowNewLoaded(retpsn) = 1
                     ret = retpsn
