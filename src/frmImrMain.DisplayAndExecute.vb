@@ -622,7 +622,6 @@ Partial Public Class frmImrMain
 
 
         Dim picmemid_Loaded As Integer
-        Dim s As String
         picmemid_Loaded = fn2picmemid(fn)
         Select Case picmemid_Loaded
 
@@ -700,9 +699,7 @@ Partial Public Class frmImrMain
                     End If
                 End If
         End Select
-        s = LF2CommaSpace(imfileinfo_priv)
-
-        checkpicstate = s
+        checkpicstate = LF2CommaSpace(imfileinfo_priv)
 
     End Function
     ''' <summary>

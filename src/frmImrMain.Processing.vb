@@ -305,9 +305,7 @@ Partial Public Class frmImrMain
                 Him = .Himorg
             End With
 
-            Dim xid As Integer
-            xid = Picnumnext
-            retpsn = picnum2picmemid_get(xid)
+            retpsn = picnum2picmemid_get(Picnumnext)
             If retpsn < 0 Then
                 Return -66
             End If

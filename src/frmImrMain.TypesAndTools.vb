@@ -174,7 +174,6 @@ Partial Public Class frmImrMain
                 img0.Dispose()
                 img0 = Clipboard.GetImage()
             End If
-            Dim imfn As String
             Dim imform As Integer
             imform = 3   '' 24Bit BMP
             Dim idx1 As Integer
@@ -202,8 +201,7 @@ Partial Public Class frmImrMain
 
                 If (dm < 0) Then
                     If (cultureCur = "ja-JP") Then      ' 08/12/24
-                        imfn = "picobj2rgbbuf()にメモリエラーがありました。"
-                        Call myMsgBox(imfn, vbOKOnly, "imr: setbuf() of PicShow")
+                        Call myMsgBox("picobj2rgbbuf()にメモリエラーがありました。", vbOKOnly, "imr: setbuf() of PicShow")
                     Else
                         Call myMsgBox("picobj2rgbbuf() had a memory error.", vbOKOnly, "imr: setbuf() of PicShow")
                     End If
