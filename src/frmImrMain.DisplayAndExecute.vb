@@ -105,13 +105,13 @@ Partial Public Class frmImrMain
 
     End Sub
 
-    Dim aa As Integer
+    Dim imInDispRunning As Integer
     Private Sub btnImInDisp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImInDisp.Click
         ' The flag makes a second click return at once while a display is still running.
-        If aa = 1 Then Exit Sub
-        aa = 1
+        If imInDispRunning = 1 Then Exit Sub
+        imInDispRunning = 1
         btnImInDisp_Click_pub()
-        aa = 0
+        imInDispRunning = 0
     End Sub
     Public Sub btnImInDisp_Click_pub()
         Dim picstate As Integer
@@ -332,7 +332,7 @@ Partial Public Class frmImrMain
         Dim wout As Integer
         Dim hout As Integer
         Dim reduceOFF As Integer
-        Dim crcb_saveON As Integer
+        Dim sizelimitret As Integer
         Dim hres As Single
         Dim vres As Single
         Dim hBmp As Bitmap
@@ -365,9 +365,9 @@ Partial Public Class frmImrMain
                 hBmp.SetResolution(hres, vres)
                 PicshowNew(picmem_out).pb1.Image = hBmp
 
-                crcb_saveON = ImSizeLimit(picmem_out, wout, hout)
+                sizelimitret = ImSizeLimit(picmem_out, wout, hout)
                 ' A failed size limit has closed the viewer, so its code is returned in place of the id.
-                If crcb_saveON < 0 Then picmem_out = crcb_saveON
+                If sizelimitret < 0 Then picmem_out = sizelimitret
             Else
                 hBmp = DirectCast(PicshowNew(picmem_out).pb1.Image, Bitmap)
                 If cbImSizeLimit.Checked And Math.Abs(dpi) > 1.0E-10 Then

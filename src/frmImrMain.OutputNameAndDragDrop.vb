@@ -14,7 +14,7 @@ Partial Public Class frmImrMain
 
         Dim im_shortname, infn, outfn, outpn, ext_im_sn As String
         Dim im_shortnameleft, currentfolder As String
-        Dim tmppn, i_DotExtension As Integer
+        Dim tmppn, i_Colon As Integer
 
         Dim wid, hei As Integer
         Dim wout, hout As Integer
@@ -65,12 +65,11 @@ Partial Public Class frmImrMain
         ' as a name part.
         If InStr(1, outfn, ":\") = 2 Or InStr(1, outfn, "\\") = 1 Or Microsoft.VisualBasic.Left(outfn, 1) = "/" Then
             currentfolder = fnPathOnly(outfn)
-            ' Despite its name, this holds the position of the first colon. A colon past position
-            ' 2 means the name is not a drive path, so the short name is the text after that
-            ' colon.
-            i_DotExtension = InStr(infn, ":")
-            If i_DotExtension > 2 Then
-                im_shortname = Microsoft.VisualBasic.Right(infn, Len(infn) - i_DotExtension)
+            ' A colon past position 2 means the name is not a drive path, so the short name is the
+            ' text after that colon.
+            i_Colon = InStr(infn, ":")
+            If i_Colon > 2 Then
+                im_shortname = Microsoft.VisualBasic.Right(infn, Len(infn) - i_Colon)
             Else
                 im_shortname = fnDelExtension(infn)
             End If
@@ -95,10 +94,10 @@ Partial Public Class frmImrMain
                 If currentfolder = "" Then
                     Exit Function
                 Else
-                    i_DotExtension = InStr(1, infn, ":")
+                    i_Colon = InStr(1, infn, ":")
                     currentfolder = fnPathOnly(currentfolder)
                     ' With no colon, InStr returns 0 and the whole input name is kept.
-                    im_shortname = Microsoft.VisualBasic.Right(infn, Len(infn) - i_DotExtension)
+                    im_shortname = Microsoft.VisualBasic.Right(infn, Len(infn) - i_Colon)
                 End If
             End If
 
@@ -254,7 +253,7 @@ Partial Public Class frmImrMain
     ''' noprocfn and shown once at DragDropEnd2.
     ''' </summary>
     Private Sub procDragDrop(ByRef fnData() As String)
-        Dim i, n, tmpidout, i_mempos2, ihei, iwid, imform As Integer
+        Dim i, n, imform, i_mempos2, ihei, iwid, im_quality As Integer
         Dim outext, outpn As String
 
         Dim cur_pi, infn, outfn As String
@@ -348,7 +347,7 @@ Partial Public Class frmImrMain
                 outext = outfn
                 outpn = tbImOutFN.Text 'get output image name
                 ' The default code matches the JPG case. FILECOPY never uses it.
-                tmpidout = 16384
+                imform = 16384
 
                 Select Case imProcType
                     Case IPTYPE.CGAIN, IPTYPE.OUTLINE, IPTYPE.WHITEBALANCE
@@ -375,28 +374,26 @@ Partial Public Class frmImrMain
                         If outext = "INPUT" Then outext = outfn
                         outpn = outpn & "." & LCase(outext)
 
-                        ' tmpidout is passed to imSaveDragDrop's imform parameter, and the local
-                        ' imform to its im_quality. Only GIF and JPG take their quality from
-                        ' nudImQuality.
+                        ' Only GIF and JPG take their quality from nudImQuality.
                         Select Case outext
                             Case "BMP"
-                                tmpidout = 4096
-                                imform = -1
+                                imform = 4096
+                                im_quality = -1
                             Case "GIF"
-                                tmpidout = 8192
-                                imform = CInt(nudImQuality.Value)
+                                imform = 8192
+                                im_quality = CInt(nudImQuality.Value)
                             Case "ICO"
-                                tmpidout = 8192 + 4096
-                                imform = 1001
+                                imform = 8192 + 4096
+                                im_quality = 1001
                             Case "PNG"
-                                tmpidout = 16384 + 8192
-                                imform = -1
+                                imform = 16384 + 8192
+                                im_quality = -1
                             Case "TIF"
-                                tmpidout = 16384 + 4096
-                                imform = -1
+                                imform = 16384 + 4096
+                                im_quality = -1
                             Case "JPG"
-                                tmpidout = 16384
-                                imform = CInt(nudImQuality.Value)
+                                imform = 16384
+                                im_quality = CInt(nudImQuality.Value)
                             Case Else
                                 If cultureCur = "ja-JP" Then
                                     noprocfn = noprocfn & vbNewLine & "拡張子が処理可能な画像ファイルでありません：  "
@@ -532,22 +529,22 @@ Partial Public Class frmImrMain
                                                 ' With AskAlways or NotDefined the overwrite flag is
                                                 ' False, and Save_Image decides what to do with the
                                                 ' existing file.
-                                                issaved = imSaveDragDrop(i_mempos2, outpn, tmpidout, imform, False)
+                                                issaved = imSaveDragDrop(i_mempos2, outpn, imform, im_quality, False)
                                             Case FNSAME.OverWriteNo
                                                 issaved = False
                                             Case FNSAME.OverWriteYes
-                                                issaved = imSaveDragDrop(i_mempos2, outpn, tmpidout, imform, True)
+                                                issaved = imSaveDragDrop(i_mempos2, outpn, imform, im_quality, True)
                                             Case FNSAME.ProcEnd
                                                 GoTo DragDropEnd2
                                             Case FNSAME.NotDefined
-                                                issaved = imSaveDragDrop(i_mempos2, outpn, tmpidout, imform, False)
+                                                issaved = imSaveDragDrop(i_mempos2, outpn, imform, im_quality, False)
                                             Case Else
                                                 issaved = False
                                         End Select
                                     Else
                                         ' A file that does not exist yet is always saved with the
                                         ' overwrite flag set.
-                                        issaved = imSaveDragDrop(i_mempos2, outpn, tmpidout, imform, True)
+                                        issaved = imSaveDragDrop(i_mempos2, outpn, imform, im_quality, True)
                                     End If
 
                                     If issaved = False Then

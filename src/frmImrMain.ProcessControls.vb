@@ -878,17 +878,17 @@ Partial Public Class frmImrMain
         errstr = notate_imoutfn()
     End Sub
 
-    Private af As Color
+    Private btnPrefixColorOrg As Color
     ''' <summary>
-    ''' The button's original colour is captured on the first change, while af is still the default
+    ''' The button's original colour is captured on the first change, while btnPrefixColorOrg is still the default
     ''' Color. The button is tinted while the prefix contains a directory part and returns to its
     ''' original colour when it does not.
     ''' </summary>
     Private Sub tbPrefix_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbPrefix.TextChanged
         Dim errstr As String, stemp As String
 
-        If af = Nothing Then
-            af = btnPrefix.BackColor
+        If btnPrefixColorOrg = Nothing Then
+            btnPrefixColorOrg = btnPrefix.BackColor
         End If
 
         errstr = notate_imoutfn()
@@ -896,7 +896,7 @@ Partial Public Class frmImrMain
             stemp = fnPathOnly(.Text)
         End With
         If stemp = "" Then
-            btnPrefix.BackColor = af
+            btnPrefix.BackColor = btnPrefixColorOrg
         Else
             btnPrefix.BackColor = Color.Aquamarine
         End If

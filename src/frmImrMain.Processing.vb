@@ -100,8 +100,8 @@ Partial Public Class frmImrMain
         mpid = fn2picmemid(fn)
         If mpid >= 0 Then
             PicshowNew(mpid).picstate = 1
-            Dim ret As Integer, Wid As Integer, Him As Integer, rk As Integer
-            tbImFileInfo.Text = checkpicstate(fn, ret, Wid, Him, rk)
+            Dim picstate As Integer, picnum As Integer, w As Integer, h As Integer
+            tbImFileInfo.Text = checkpicstate(fn, picstate, picnum, w, h)
         Else
             If cultureCur = "ja-JP" Then
                 tbImFileInfo.Text = "ファイルは削除され、存在しません"
@@ -255,7 +255,7 @@ Partial Public Class frmImrMain
         Dim ret As Integer
         Dim picmemid As Integer, retpsn As Integer
         Dim Wim As Integer, Him As Integer
-        Dim sameWH As Boolean, Wout As Integer, Hout As Integer
+        Dim sizelimited As Boolean, Wout As Integer, Hout As Integer
         If picnumin <= -1 Then
             Dim dir As String
 
@@ -267,7 +267,7 @@ Partial Public Class frmImrMain
             End If
 
             dir = fnim2wh(fnin, Wim, Him)
-            sameWH = getwhout(Wim, Him, Wout, Hout)
+            sizelimited = getwhout(Wim, Him, Wout, Hout)
             ' Output must be at least 8x8. The reserved slot is released before returning -1.
             If Wout < 8 Or Hout < 8 Then
                 If cultureCur = "ja-JP" Then
@@ -310,7 +310,7 @@ Partial Public Class frmImrMain
                 Return -66
             End If
 
-            sameWH = getwhout(Wim, Him, Wout, Hout)
+            sizelimited = getwhout(Wim, Him, Wout, Hout)
             If Wout < 8 Or Hout < 8 Then
                 If cultureCur = "ja-JP" Then
                     myMsgBox("画像サイズは " & Wout & "x" & Hout & " です。" & vbNewLine & "8(横の画素数））x8（縦の画素数）以上が必要です。", MsgBoxStyle.OkOnly, "imr: 画像サイズエラー")
@@ -332,18 +332,18 @@ Partial Public Class frmImrMain
 
 EP2:
         Dim ret12 As Integer
-        ' When sameWH is true, the source is first resampled into a Wout x Hout buffer. For
+        ' When sizelimited is true, the source is first resampled into a Wout x Hout buffer. For
         ' 640x480 that is 307200 elements, indices 0..307199.
-        If sameWH Then
-            Dim gwid As Integer, gbid As Integer
+        If sizelimited Then
+            Dim sizeofbuf As Integer, maxid As Integer
             Dim cbufsh As ARGBBUF
 
-            gwid = Wout * Hout
-            gbid = gwid - 1
+            sizeofbuf = Wout * Hout
+            maxid = sizeofbuf - 1
             Try
                 With cbufsh
                     .r = Nothing : .g = Nothing : .b = Nothing : .a = Nothing
-                    ReDim .r(gbid) : ReDim .g(gbid) : ReDim .b(gbid) : ReDim .a(gbid)
+                    ReDim .r(maxid) : ReDim .g(maxid) : ReDim .b(maxid) : ReDim .a(maxid)
                 End With
             Catch ex As Exception
                 With cbufsh
@@ -373,7 +373,7 @@ EP2:
             Try
                 With cbuf(retpsn)
                     .r = Nothing : .g = Nothing : .b = Nothing : .a = Nothing
-                    ReDim .r(gbid) : ReDim .g(gbid) : ReDim .b(gbid) : ReDim .a(gbid)
+                    ReDim .r(maxid) : ReDim .g(maxid) : ReDim .b(maxid) : ReDim .a(maxid)
                 End With
             Catch ex As Exception
                 With cbuf(retpsn)

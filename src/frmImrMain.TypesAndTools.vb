@@ -310,11 +310,11 @@ Partial Public Class frmImrMain
         ' Only entries 0 to 255 are filled. The scaling below keeps every index at or below 255,
         ' because max\2 is less than max.
         Static sRGBTab(256) As Byte
-        ' Once gencserror is True the table is not rebuilt. As a Static local it is built once per
+        ' Once sRGBTabBuilt is True the table is not rebuilt. As a Static local it is built once per
         ' form instance.
-        Static gencserror As Boolean
+        Static sRGBTabBuilt As Boolean
         ' 08/12/01
-        If (gencserror = False) Then
+        If (sRGBTabBuilt = False) Then
             Dim b As Double
             Dim i As Integer
             For i = 0 To 255
@@ -329,7 +329,7 @@ Partial Public Class frmImrMain
                 b = b * 255 + 0.5
                 sRGBTab(i) = Int(b)
             Next
-            gencserror = True
+            sRGBTabBuilt = True
         End If
 
         ' Negative inputs count as zero. All zero gives white rather than dividing by zero.
