@@ -625,12 +625,12 @@ Partial Public Class frmImrMain
         picmemid_Loaded = fn2picmemid(fn)
         Select Case picmemid_Loaded
 
-            Case -1
-                picstate = 0 'In File
+            Case isPicmemidFnDir.FnImYes
+                picstate = PicSt.ImFile 'In File
                 picnum = -1
                 imfileinfo_priv = fnim2wh(fn, w, h)
-            Case -2
-                picstate = -1
+            Case isPicmemidFnDir.FnImNo
+                picstate = PicSt.AFile
                 picnum = -1
                 w = 0
                 h = 0
@@ -639,8 +639,8 @@ Partial Public Class frmImrMain
                 Else
                     imfileinfo_priv = "Select an Image File."
                 End If
-            Case -3
-                picstate = -2
+            Case isPicmemidFnDir.DirYes
+                picstate = PicSt.ERR
                 picnum = -1
                 w = 0
                 h = 0
@@ -649,8 +649,8 @@ Partial Public Class frmImrMain
                 Else
                     imfileinfo_priv = "Select an existing file."
                 End If
-            Case -4
-                picstate = -2
+            Case isPicmemidFnDir.DirNo
+                picstate = PicSt.ERR
                 picnum = -1
                 w = 0
                 h = 0
@@ -659,7 +659,7 @@ Partial Public Class frmImrMain
                 Else
                     imfileinfo_priv = "The selected file path is wrong."
                 End If
-            Case -6
+            Case isPicmemidFnDir.PrtSc
                 picstate = 6
                 picnum = -1
                 w = 0

@@ -581,16 +581,16 @@ Partial Public Class frmImrMain
             OpenFileDialog1.InitialDirectory = fn
             OpenFileDialog1.FileName = fn
         Else
-            If (imr = -2) Then
+            If (imr = isPicmemidFnDir.FnImNo) Then
                 OpenFileDialog1.InitialDirectory = fn
                 OpenFileDialog1.FileName = fn
-            ElseIf (imr = -1) Then
+            ElseIf (imr = isPicmemidFnDir.FnImYes) Then
                 OpenFileDialog1.InitialDirectory = fn
                 OpenFileDialog1.FileName = fn
-            ElseIf (imr = -3) Then
+            ElseIf (imr = isPicmemidFnDir.DirYes) Then
                 OpenFileDialog1.InitialDirectory = fnCorrectDirNameOnly_woyen(fn)
                 OpenFileDialog1.FileName = fnOnly(fn)
-            ElseIf (imr = -4) Then
+            ElseIf (imr = isPicmemidFnDir.DirNo) Then
                 If (File.Exists(curImdisp.lastOKpath_in)) Then
                     OpenFileDialog1.InitialDirectory = curImdisp.lastOKpath_in
                     OpenFileDialog1.FileName = curImdisp.lastOKpath_in
