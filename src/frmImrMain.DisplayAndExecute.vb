@@ -105,13 +105,13 @@ Partial Public Class frmImrMain
 
     End Sub
 
-    Dim aa As Integer
+    Dim imInDispRunning As Integer
     Private Sub btnImInDisp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImInDisp.Click
         ' The flag makes a second click return at once while a display is still running.
-        If aa = 1 Then Exit Sub
-        aa = 1
+        If imInDispRunning = 1 Then Exit Sub
+        imInDispRunning = 1
         btnImInDisp_Click_pub()
-        aa = 0
+        imInDispRunning = 0
     End Sub
     Public Sub btnImInDisp_Click_pub()
         Dim picstate As Integer
@@ -332,7 +332,7 @@ Partial Public Class frmImrMain
         Dim wout As Integer
         Dim hout As Integer
         Dim reduceOFF As Integer
-        Dim crcb_saveON As Integer
+        Dim sizelimitret As Integer
         Dim hres As Single
         Dim vres As Single
         Dim hBmp As Bitmap
@@ -365,9 +365,9 @@ Partial Public Class frmImrMain
                 hBmp.SetResolution(hres, vres)
                 PicshowNew(picmem_out).pb1.Image = hBmp
 
-                crcb_saveON = ImSizeLimit(picmem_out, wout, hout)
+                sizelimitret = ImSizeLimit(picmem_out, wout, hout)
                 ' A failed size limit has closed the viewer, so its code is returned in place of the id.
-                If crcb_saveON < 0 Then picmem_out = crcb_saveON
+                If sizelimitret < 0 Then picmem_out = sizelimitret
             Else
                 hBmp = DirectCast(PicshowNew(picmem_out).pb1.Image, Bitmap)
                 If cbImSizeLimit.Checked And Math.Abs(dpi) > 1.0E-10 Then
@@ -568,7 +568,7 @@ Partial Public Class frmImrMain
         ext = fnExtension(fn)
 
         fn = fnDelExtension(fn) & "-" & wout & "x" & hout & "." & ext
-        picmem_out = picshowNewandRGB(fn, wout, hout, 3)
+        picmem_out = picshowNewandRGB(fn, wout, hout, PicSt.outputimage)
 
 
         If picmem_out >= 0 Then
@@ -622,16 +622,15 @@ Partial Public Class frmImrMain
 
 
         Dim picmemid_Loaded As Integer
-        Dim s As String
         picmemid_Loaded = fn2picmemid(fn)
         Select Case picmemid_Loaded
 
-            Case -1
-                picstate = 0 'In File
+            Case isPicmemidFnDir.FnImYes
+                picstate = PicSt.ImFile 'In File
                 picnum = -1
                 imfileinfo_priv = fnim2wh(fn, w, h)
-            Case -2
-                picstate = -1
+            Case isPicmemidFnDir.FnImNo
+                picstate = PicSt.AFile
                 picnum = -1
                 w = 0
                 h = 0
@@ -640,8 +639,8 @@ Partial Public Class frmImrMain
                 Else
                     imfileinfo_priv = "Select an Image File."
                 End If
-            Case -3
-                picstate = -2
+            Case isPicmemidFnDir.DirYes
+                picstate = PicSt.ERR
                 picnum = -1
                 w = 0
                 h = 0
@@ -650,8 +649,8 @@ Partial Public Class frmImrMain
                 Else
                     imfileinfo_priv = "Select an existing file."
                 End If
-            Case -4
-                picstate = -2
+            Case isPicmemidFnDir.DirNo
+                picstate = PicSt.ERR
                 picnum = -1
                 w = 0
                 h = 0
@@ -660,7 +659,7 @@ Partial Public Class frmImrMain
                 Else
                     imfileinfo_priv = "The selected file path is wrong."
                 End If
-            Case -6
+            Case isPicmemidFnDir.PrtSc
                 picstate = 6
                 picnum = -1
                 w = 0
@@ -700,9 +699,7 @@ Partial Public Class frmImrMain
                     End If
                 End If
         End Select
-        s = LF2CommaSpace(imfileinfo_priv)
-
-        checkpicstate = s
+        checkpicstate = LF2CommaSpace(imfileinfo_priv)
 
     End Function
     ''' <summary>

@@ -63,7 +63,7 @@ Partial Public Class frmImrMain
 
             ' The file is loaded into the reserved slot. A status different from memidin is a
             ' failure and is passed back to the caller as is.
-            statnum = picshowNewandRGB(fnin, Win, Hin, 4)
+            statnum = picshowNewandRGB(fnin, Win, Hin, PicSt.loadedimage)
             If statnum <> memidin Then
                 'memory error
                 Picmemid2Picnum(memidout) = -1
@@ -112,7 +112,7 @@ Partial Public Class frmImrMain
 
             ' The in-memory case opens a separate output window already sized to the limited Wn x
             ' Hn.
-            statnum = picshowNewandRGB(fnout, Wn, Hn, 3)
+            statnum = picshowNewandRGB(fnout, Wn, Hn, PicSt.outputimage)
             If statnum < 0 Then
                 Picmemid2Picnum(memidout) = -1
                 whitebalanceproccmd = statnum
@@ -828,7 +828,7 @@ Partial Public Class frmImrMain
 
     Private Sub cbProcLevel_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbProcLevel.CheckedChanged
         Dim stp As String
-        ipp.cbproclevel = CType(Me.cbProcLevel.Checked, Boolean)
+        ipp.cbproclevel = Me.cbProcLevel.Checked
         stp = notate_imoutfn()
     End Sub
 
@@ -846,7 +846,7 @@ Partial Public Class frmImrMain
 
     Private Sub cbEdgeLevel_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbEdgeLevel.CheckedChanged
         Dim stp As String
-        ipp.cbedgelevel = CType(Me.cbEdgeLevel.Checked, Boolean)
+        ipp.cbedgelevel = Me.cbEdgeLevel.Checked
         stp = notate_imoutfn()
     End Sub
 
@@ -878,17 +878,17 @@ Partial Public Class frmImrMain
         errstr = notate_imoutfn()
     End Sub
 
-    Private af As Color
+    Private btnPrefixColorOrg As Color
     ''' <summary>
-    ''' The button's original colour is captured on the first change, while af is still the default
+    ''' The button's original colour is captured on the first change, while btnPrefixColorOrg is still the default
     ''' Color. The button is tinted while the prefix contains a directory part and returns to its
     ''' original colour when it does not.
     ''' </summary>
     Private Sub tbPrefix_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbPrefix.TextChanged
         Dim errstr As String, stemp As String
 
-        If af = Nothing Then
-            af = btnPrefix.BackColor
+        If btnPrefixColorOrg = Nothing Then
+            btnPrefixColorOrg = btnPrefix.BackColor
         End If
 
         errstr = notate_imoutfn()
@@ -896,7 +896,7 @@ Partial Public Class frmImrMain
             stemp = fnPathOnly(.Text)
         End With
         If stemp = "" Then
-            btnPrefix.BackColor = af
+            btnPrefix.BackColor = btnPrefixColorOrg
         Else
             btnPrefix.BackColor = Color.Aquamarine
         End If

@@ -100,8 +100,8 @@ Partial Public Class frmImrMain
         mpid = fn2picmemid(fn)
         If mpid >= 0 Then
             PicshowNew(mpid).picstate = 1
-            Dim ret As Integer, Wid As Integer, Him As Integer, rk As Integer
-            tbImFileInfo.Text = checkpicstate(fn, ret, Wid, Him, rk)
+            Dim picstate As Integer, picnum As Integer, w As Integer, h As Integer
+            tbImFileInfo.Text = checkpicstate(fn, picstate, picnum, w, h)
         Else
             If cultureCur = "ja-JP" Then
                 tbImFileInfo.Text = "ファイルは削除され、存在しません"
@@ -255,12 +255,11 @@ Partial Public Class frmImrMain
         Dim ret As Integer
         Dim picmemid As Integer, retpsn As Integer
         Dim Wim As Integer, Him As Integer
-        Dim sameWH As Boolean, Wout As Integer, Hout As Integer
+        Dim sizelimited As Boolean, Wout As Integer, Hout As Integer
         If picnumin <= -1 Then
             Dim dir As String
 
             '分岐点：picnumin = -1 (filename input)
-            Dim wpicid As Integer = Picnumnext
             retpsn = picnum2picmemid_get(Picnumnext)
             picmemid = retpsn
             If retpsn < 0 Then
@@ -268,7 +267,7 @@ Partial Public Class frmImrMain
             End If
 
             dir = fnim2wh(fnin, Wim, Him)
-            sameWH = getwhout(Wim, Him, Wout, Hout)
+            sizelimited = getwhout(Wim, Him, Wout, Hout)
             ' Output must be at least 8x8. The reserved slot is released before returning -1.
             If Wout < 8 Or Hout < 8 Then
                 If cultureCur = "ja-JP" Then
@@ -281,7 +280,7 @@ Partial Public Class frmImrMain
             End If
 
             Dim wretx As Integer
-            wretx = picshowNewandRGB(fnin, Wim, Him, 4)
+            wretx = picshowNewandRGB(fnin, Wim, Him, PicSt.loadedimage)
             ' If the loader used a different slot or failed, the reserved one is released and the
             ' loader's result is passed back.
             If wretx = retpsn Then
@@ -306,14 +305,12 @@ Partial Public Class frmImrMain
                 Him = .Himorg
             End With
 
-            Dim xid As Integer
-            xid = Picnumnext
-            retpsn = picnum2picmemid_get(xid)
+            retpsn = picnum2picmemid_get(Picnumnext)
             If retpsn < 0 Then
                 Return -66
             End If
 
-            sameWH = getwhout(Wim, Him, Wout, Hout)
+            sizelimited = getwhout(Wim, Him, Wout, Hout)
             If Wout < 8 Or Hout < 8 Then
                 If cultureCur = "ja-JP" Then
                     myMsgBox("画像サイズは " & Wout & "x" & Hout & " です。" & vbNewLine & "8(横の画素数））x8（縦の画素数）以上が必要です。", MsgBoxStyle.OkOnly, "imr: 画像サイズエラー")
@@ -324,7 +321,7 @@ Partial Public Class frmImrMain
                 Return -1
             End If
             Dim wretx As Integer
-            wretx = picshowNewandRGB(fnout, Wout, Hout, 3)
+            wretx = picshowNewandRGB(fnout, Wout, Hout, PicSt.outputimage)
             If wretx < 0 Then
                 Picmemid2Picnum(retpsn) = -1
                 Return wretx
@@ -335,18 +332,18 @@ Partial Public Class frmImrMain
 
 EP2:
         Dim ret12 As Integer
-        ' When sameWH is true, the source is first resampled into a Wout x Hout buffer. For
+        ' When sizelimited is true, the source is first resampled into a Wout x Hout buffer. For
         ' 640x480 that is 307200 elements, indices 0..307199.
-        If sameWH Then
-            Dim gwid As Integer, gbid As Integer
+        If sizelimited Then
+            Dim sizeofbuf As Integer, maxid As Integer
             Dim cbufsh As ARGBBUF
 
-            gwid = Wout * Hout
-            gbid = gwid - 1
+            sizeofbuf = Wout * Hout
+            maxid = sizeofbuf - 1
             Try
                 With cbufsh
                     .r = Nothing : .g = Nothing : .b = Nothing : .a = Nothing
-                    ReDim .r(gbid) : ReDim .g(gbid) : ReDim .b(gbid) : ReDim .a(gbid)
+                    ReDim .r(maxid) : ReDim .g(maxid) : ReDim .b(maxid) : ReDim .a(maxid)
                 End With
             Catch ex As Exception
                 With cbufsh
@@ -376,7 +373,7 @@ EP2:
             Try
                 With cbuf(retpsn)
                     .r = Nothing : .g = Nothing : .b = Nothing : .a = Nothing
-                    ReDim .r(gbid) : ReDim .g(gbid) : ReDim .b(gbid) : ReDim .a(gbid)
+                    ReDim .r(maxid) : ReDim .g(maxid) : ReDim .b(maxid) : ReDim .a(maxid)
                 End With
             Catch ex As Exception
                 With cbuf(retpsn)
@@ -452,11 +449,11 @@ retmpID:
             ' State 3 becomes 1. State 4 gets the output path as its save name. Any other state
             ' discards the viewer and returns -3.
             Select Case PicshowNew(retpsn).picstate
-                Case 3
-                    PicshowNew(retpsn).picstate = 1
+                Case PicSt.outputimage
+                    PicshowNew(retpsn).picstate = PicSt.procimage
                     PicshowNewLoaded(retpsn) = 1
                     ret = retpsn
-                Case 4
+                Case PicSt.loadedimage
                     PicshowNew(retpsn).RenamePathname2BeSaved(fnout, 1)
                     PicshowNewLoaded(retpsn) = 1
                     ret = retpsn
@@ -627,9 +624,9 @@ moretonemapping:
                 limitout = uplmt
             End If
         End If
-        c1in = CDbl(limitin / 255)
+        c1in = limitin / 255
         c1out = 0 / 255
-        c4in = CDbl(limitout / 255)
+        c4in = limitout / 255
         c4out = 255 / 255
 
         lrate = 0.2
@@ -658,12 +655,12 @@ moretonemapping:
 
         ' The 20% limits give the inner points. They are nudged 2e-10 inside c1in and c4in so the
         ' order c1in < c2in < c3in < c4in always holds.
-        c2in = CDbl(limitin / 255)
+        c2in = limitin / 255
         If c2in < c1in + 0.0000000001 Then
             c2in = c1in + 0.0000000002
         End If
 
-        c3in = CDbl(limitout / 255)
+        c3in = limitout / 255
         If c3in > c4in - 0.0000000001 Then
             c3in = c4in - 0.0000000002
         End If

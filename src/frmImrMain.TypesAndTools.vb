@@ -174,7 +174,6 @@ Partial Public Class frmImrMain
                 img0.Dispose()
                 img0 = Clipboard.GetImage()
             End If
-            Dim imfn As String
             Dim imform As Integer
             imform = 3   '' 24Bit BMP
             Dim idx1 As Integer
@@ -202,8 +201,7 @@ Partial Public Class frmImrMain
 
                 If (dm < 0) Then
                     If (cultureCur = "ja-JP") Then      ' 08/12/24
-                        imfn = "picobj2rgbbuf()にメモリエラーがありました。"
-                        Call myMsgBox(imfn, vbOKOnly, "imr: setbuf() of PicShow")
+                        Call myMsgBox("picobj2rgbbuf()にメモリエラーがありました。", vbOKOnly, "imr: setbuf() of PicShow")
                     Else
                         Call myMsgBox("picobj2rgbbuf() had a memory error.", vbOKOnly, "imr: setbuf() of PicShow")
                     End If
@@ -213,12 +211,6 @@ Partial Public Class frmImrMain
                 PicshowNew(idx1).Visible = True
                 PicshowNewLoaded(idx1) = 1
                 PicshowNew(idx1).picstate = 1
-                Dim ssmes As String
-                If (cultureCur = "ja-JP") Then      ' 08/12/24
-                    ssmes = "スクリーンキャプチャの画像です。大きさ: " & CStr(xdim) & "x" & CStr(ydim)
-                Else
-                    ssmes = "Screen Capture Image: " & CStr(xdim) & "x" & CStr(ydim)
-                End If
             End With
             ' Returns the new picture index. The menu handler uses it to put the capture name into
             ' tbImInFN.
@@ -318,11 +310,11 @@ Partial Public Class frmImrMain
         ' Only entries 0 to 255 are filled. The scaling below keeps every index at or below 255,
         ' because max\2 is less than max.
         Static sRGBTab(256) As Byte
-        ' Once gencserror is True the table is not rebuilt. As a Static local it is built once per
+        ' Once sRGBTabBuilt is True the table is not rebuilt. As a Static local it is built once per
         ' form instance.
-        Static gencserror As Boolean
+        Static sRGBTabBuilt As Boolean
         ' 08/12/01
-        If (gencserror = False) Then
+        If (sRGBTabBuilt = False) Then
             Dim b As Double
             Dim i As Integer
             For i = 0 To 255
@@ -337,7 +329,7 @@ Partial Public Class frmImrMain
                 b = b * 255 + 0.5
                 sRGBTab(i) = Int(b)
             Next
-            gencserror = True
+            sRGBTabBuilt = True
         End If
 
         ' Negative inputs count as zero. All zero gives white rather than dividing by zero.
@@ -371,7 +363,6 @@ Partial Public Class frmImrMain
         lblCol.BackColor = Color.FromArgb(255, rrr, ggg, bbb)
     End Sub
     Private Sub lblCol_BackColorChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblCol.BackColorChanged
-        Dim newone As Integer = 1
     End Sub
 
     Private Sub lblCol_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lblCol.Click
