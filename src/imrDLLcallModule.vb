@@ -782,9 +782,6 @@ Module imrDLLcallModule
         Dim errmsg As String
         Dim imok As Boolean
         Dim screeninfobm As Bitmap
-        Dim pictureboximage As Bitmap
-        Dim pictureboximage32 As Bitmap
-        Dim pictureboximage32zoom As Bitmap
         Dim wsizelimit As Single
         Dim rc As Integer
         Dim picshownbr As Integer
@@ -1108,7 +1105,7 @@ Module imrDLLcallModule
     End Function
     'jimrwhitebalance
     Public Function imrwhitebalance(ByRef cin As ARGBBUF, ByRef cout As ARGBBUF, ByVal w As Integer, ByVal h As Integer) As Integer
-        Dim abit, gbit, rc As Integer
+        Dim rc As Integer
         Dim rcorrx1024, bcorrx1024, wh As Integer
         ' A message left by an earlier engine call is shown first, titled as stored, before this
         ' call's own message is read below.
