@@ -842,8 +842,8 @@ Public Module imrGraphicModule
             xcz = xczn / (-znew) : ycz = yczn / (-znew)
             ' Unary minus binds tighter than \, so this is (wim + (-znew) \ 2) \ (-znew), the
             ' reduced size rounded to the nearest pixel.
-            w2 = CInt((wim + -znew \ 2) \ (-znew))
-            h2 = CInt((him + -znew \ 2) \ (-znew))
+            w2 = (wim + -znew \ 2) \ (-znew)
+            h2 = (him + -znew \ 2) \ (-znew)
         End If
         pb1left = CInt((wpanel1 - 1) \ 2 - xcz)
         pb1top = CInt((hpanel1 - 1) \ 2 - ycz)
