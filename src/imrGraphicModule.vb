@@ -220,8 +220,7 @@ Public Module imrGraphicModule
             ReDim cdib(w * h - 1)
         Catch ex As Exception
             cdib = Nothing
-            Dim errstr As String = ex.Message
-            myMsgBox(errstr, MsgBoxStyle.OkOnly, APPNAME)
+            myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
             Return -65
         End Try
         imrDLLcallModule.argb2dib4byte(cbuffer, cTransp, w, h, cdib)
@@ -266,8 +265,7 @@ Public Module imrGraphicModule
 
         Catch ex As Exception
             cdib = Nothing
-            Dim errstr As String = ex.Message
-            myMsgBox(errstr, MsgBoxStyle.OkOnly, APPNAME)
+            myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
             Return -68
         End Try
 
@@ -411,8 +409,7 @@ Public Module imrGraphicModule
             ReDim x.b(p)
         Catch ex As Exception
             x.a = Nothing : x.r = Nothing : x.g = Nothing : x.b = Nothing
-            Dim errstr As String = ex.Message
-            myMsgBox(errstr, MsgBoxStyle.OkOnly, APPNAME)
+            myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
             Exit Sub
         End Try
         For i = 0 To p
@@ -467,8 +464,7 @@ Public Module imrGraphicModule
             ReDim x.b(p)
         Catch ex As Exception
             x.a = Nothing : x.r = Nothing : x.g = Nothing : x.b = Nothing
-            Dim errstr As String = ex.Message
-            myMsgBox(errstr, MsgBoxStyle.OkOnly, APPNAME)
+            myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
             Exit Sub
         End Try
         ' The current pixels are read first so that only alpha changes when they are written back.
@@ -793,11 +789,9 @@ Public Module imrGraphicModule
         v_x = x_cen - (xlp - xlz2) : v_y = y_cen - (ytp - ytz2)
         Dim v_x2, v_y2 As Double
         v_x2 = v_x * cc - v_y * ss : v_y2 = v_x * ss + v_y * cc
-        Dim xcen2, ycen2 As Double
-        xcen2 = x_cen : ycen2 = y_cen
 
-        l = CInt(xlz - (v_x2 - xcen2))
-        t = CInt(ytz - (v_y2 - ycen2))
+        l = CInt(xlz - (v_x2 - x_cen))
+        t = CInt(ytz - (v_y2 - y_cen))
 
         ' The offset is kept between wpanel1 - w and 0 so no gap shows at the panel edge. When the
         ' view is narrower than the panel, the offset is 0.
