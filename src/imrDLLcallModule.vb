@@ -784,7 +784,6 @@ Module imrDLLcallModule
         Dim screeninfobm As Bitmap
         Dim wsizelimit As Single
         Dim rc As Integer
-        Dim picshownbr As Integer
         Dim cwb As ARGBBUF
         '
         picin = fn2picmemid(fnimin)
@@ -912,8 +911,7 @@ Module imrDLLcallModule
             himin = PicshowNew(picin).Himorg
             ImInWDpi = PicshowNew(picin).pb1.Image.HorizontalResolution
             ImInHDpi = PicshowNew(picin).pb1.Image.VerticalResolution
-            picshownbr = Picnumnext
-            picout = picnum2picmemid_get(picshownbr)
+            picout = picnum2picmemid_get(Picnumnext)
             If picout < 0 Then
                 Return -66
             End If
@@ -1174,7 +1172,7 @@ Module imrDLLcallModule
     'jimrPixValAv
     Public Function imrpixvalav(ByVal pixnum As Integer, ByRef cin As ARGBBUF, ByVal x As Integer, ByVal y As Integer, ByVal w As Integer, ByVal h As Integer) As Integer
         Dim rav, gav, bav, r, g, b, wh, rc, yv, j, i, tmp As Integer
-        Dim r1, g1, ttt As Double
+        Dim r1, g1 As Double
         '
         Static flag As Boolean
         ' bo1 has 257 slots, of which 0 to 255 are filled. Static keeps both bo1 and flag across
@@ -1189,8 +1187,7 @@ Module imrDLLcallModule
                 r1 = i
                 r1 /= 255.0#
                 If r1 > 0.0812 Then
-                    ttt = ((r1 + 0.099) / (1.099)) ^ (1 / 0.45)
-                    g1 = ttt
+                    g1 = ((r1 + 0.099) / (1.099)) ^ (1 / 0.45)
                 Else
                     g1 = r1 / 4.5
                 End If
