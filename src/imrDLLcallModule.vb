@@ -829,7 +829,7 @@ Module imrDLLcallModule
             End If
             '
             imok = getwhout(wimin, himin, wimout, himout)
-            rc = picshowNewandRGB(fnimout, wimout, himout, 3)
+            rc = picshowNewandRGB(fnimout, wimout, himout, PicSt.outputimage)
             If rc < 0 Then
                 cwa.r = Nothing
                 cwa.g = Nothing
@@ -917,7 +917,7 @@ Module imrDLLcallModule
             End If
             '
             imok = getwhout(wimin, himin, wimout, himout)
-            rc = picshowNewandRGB(fnimout, wimout, himout, 3)
+            rc = picshowNewandRGB(fnimout, wimout, himout, PicSt.outputimage)
             If rc < 0 Then
                 Return rc
             End If
@@ -1003,12 +1003,12 @@ Module imrDLLcallModule
         End If
         ' The window must still have picstate 3 here. It is then set to 1 and its id is returned.
         ii = PicshowNew(picout).picstate
-        If ii <> 3 Then
+        If ii <> PicSt.outputimage Then
             errmsg = "picstate: " & ii & " is wrong. check this."
             Call myMsgBox(errmsg, , "filgenpurp_memorfile() of imr")
             Return -3
         End If
-        PicshowNew(picout).picstate = 1
+        PicshowNew(picout).picstate = PicSt.procimage
         Return picout
     End Function
     'jimsize_limit

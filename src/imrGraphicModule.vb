@@ -50,7 +50,7 @@ Public Module imrGraphicModule
 
     Public picmemidCopy As Integer
     Public picpb2idCopy As Integer
-    Private Const PICMEMIDMAX As Integer = 20
+    Private Const PICMEMIDMAX As Integer = PICSHOWMAX
     ''' <summary>
     ''' A bound of 20 gives 21 entries, for picmemid 0 to 20.
     ''' </summary>

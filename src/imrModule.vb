@@ -317,7 +317,7 @@ Public Module imrModule
         p.picname = IIf(cultureCur = "ja-JP", "画像", "IM") & Format(Picnumnext + 1, "00") & ":" & fnDelExtension(fnOnly(fn))
         p.metext = p.picname & " (" & w & "," & h & ")"
         p.Text = p.metext
-        If state = 3 Then p.pb1.Image = New Bitmap(w, h, Imaging.PixelFormat.Format32bppArgb)
+        If state = PicSt.outputimage Then p.pb1.Image = New Bitmap(w, h, Imaging.PixelFormat.Format32bppArgb)
         p.PicShowInit()
         If PicshowNewLoaded(id) < 0 Then
             p.Dispose()
