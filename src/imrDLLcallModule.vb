@@ -780,9 +780,9 @@ Module imrDLLcallModule
         Dim wimin, himin, picin As Integer
         Dim wimout, himout, picout As Integer
         Dim errmsg As String
-        Dim imok As Boolean
-        Dim screeninfobm As Bitmap
-        Dim wsizelimit As Single
+        Dim sizelimited As Boolean
+        Dim bmpout As Bitmap
+        Dim dpi As Single
         Dim rc As Integer
         Dim cwb As ARGBBUF
         '
@@ -828,7 +828,7 @@ Module imrDLLcallModule
                 Return -66
             End If
             '
-            imok = getwhout(wimin, himin, wimout, himout)
+            sizelimited = getwhout(wimin, himin, wimout, himout)
             rc = picshowNewandRGB(fnimout, wimout, himout, PicSt.outputimage)
             If rc < 0 Then
                 cwa.r = Nothing
@@ -840,7 +840,7 @@ Module imrDLLcallModule
             picout = rc
             ' When getwhout returns True, the input is first reduced or cropped into cwb at wimout
             ' by himout, and the filter runs on that.
-            If imok = True Then
+            If sizelimited = True Then
                 Dim picsizeout As Integer = wimout * himout - 1
                 Try
                     cwb.r = Nothing
@@ -916,12 +916,12 @@ Module imrDLLcallModule
                 Return -66
             End If
             '
-            imok = getwhout(wimin, himin, wimout, himout)
+            sizelimited = getwhout(wimin, himin, wimout, himout)
             rc = picshowNewandRGB(fnimout, wimout, himout, PicSt.outputimage)
             If rc < 0 Then
                 Return rc
             End If
-            If imok = True Then
+            If sizelimited = True Then
                 Dim picsizeout As Integer = wimout * himout - 1
                 Try
                     cwb.r = Nothing
@@ -984,16 +984,16 @@ Module imrDLLcallModule
         If frmImrMain.cbImSizeLimit.Checked Then
             ' Val gives 0 for text that does not start with a number, so blank or invalid text
             ' falls back to the source resolution. Text such as 300dpi gives 300.
-            wsizelimit = Val(frmImrMain.tbDpi.Text)
-            screeninfobm = PicshowNew(picout).pb1.Image
-            If wsizelimit > 0.0# Then
-                screeninfobm.SetResolution(wsizelimit, wsizelimit)
+            dpi = Val(frmImrMain.tbDpi.Text)
+            bmpout = PicshowNew(picout).pb1.Image
+            If dpi > 0.0# Then
+                bmpout.SetResolution(dpi, dpi)
             Else
-                screeninfobm.SetResolution(ImInWDpi, ImInHDpi)
+                bmpout.SetResolution(ImInWDpi, ImInHDpi)
             End If
         Else
-            screeninfobm = PicshowNew(picout).pb1.Image
-            screeninfobm.SetResolution(ImInWDpi, ImInHDpi)
+            bmpout = PicshowNew(picout).pb1.Image
+            bmpout.SetResolution(ImInWDpi, ImInHDpi)
         End If
         ' When autoimdragdrop is True the new window is left hidden.
         If autoimdragdrop = True Then
