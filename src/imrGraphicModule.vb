@@ -381,8 +381,8 @@ Public Module imrGraphicModule
     Public Sub imrSetRect(ByRef im As Image, ByVal c As BGRACOL, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal picmemid As Integer, ByVal pb2id As Integer)
 
         Dim alphastmp As BGRACOL
-        Dim x As ARGBBUF
-        Dim i, w, h, p, lx, ly, spox As Integer
+        Dim rectbuf As ARGBBUF
+        Dim i, w, h, p, lx, ly, rc As Integer
 
         If pb2id = 0 Then
             With PicshowNew(picmemid).argbTranspPb1
@@ -403,27 +403,27 @@ Public Module imrGraphicModule
         w = x2 - x1 + 1 : h = y2 - y1 + 1
         p = w * h - 1
         Try
-            ReDim x.a(p)
-            ReDim x.r(p)
-            ReDim x.g(p)
-            ReDim x.b(p)
+            ReDim rectbuf.a(p)
+            ReDim rectbuf.r(p)
+            ReDim rectbuf.g(p)
+            ReDim rectbuf.b(p)
         Catch ex As Exception
-            x.a = Nothing : x.r = Nothing : x.g = Nothing : x.b = Nothing
+            rectbuf.a = Nothing : rectbuf.r = Nothing : rectbuf.g = Nothing : rectbuf.b = Nothing
             myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
             Exit Sub
         End Try
         For i = 0 To p
-            x.a(i) = c.a : x.r(i) = c.r : x.g(i) = c.g : x.b(i) = c.b
+            rectbuf.a(i) = c.a : rectbuf.r(i) = c.r : rectbuf.g(i) = c.g : rectbuf.b(i) = c.b
         Next
-        spox = imfromargbbuf(im, x1, y1, w, h, x, alphastmp)
+        rc = imfromargbbuf(im, x1, y1, w, h, rectbuf, alphastmp)
         If pb2id = 0 Then
             If picmemid >= 0 Then
                 Dim wimorg As Integer = im.Width
                 Dim himorg As Integer = im.Height
-                imrDLLcallModule.imrCbuf2toCbuf1(x, w, h, cbuf(picmemid), wimorg, himorg, x1, y1)
+                imrDLLcallModule.imrCbuf2toCbuf1(rectbuf, w, h, cbuf(picmemid), wimorg, himorg, x1, y1)
             End If
         End If
-        x.a = Nothing : x.r = Nothing : x.g = Nothing : x.b = Nothing
+        rectbuf.a = Nothing : rectbuf.r = Nothing : rectbuf.g = Nothing : rectbuf.b = Nothing
     End Sub
 
     ''' <summary>
@@ -433,8 +433,8 @@ Public Module imrGraphicModule
     Public Sub imrSetRectAlpha(ByRef im As Image, ByVal alpha As Integer, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal picmemid As Integer, ByVal pb2id As Integer)
 
         Dim alphastmp As BGRACOL
-        Dim x As ARGBBUF
-        Dim i, w, h, p, lx, ly, spox As Integer
+        Dim rectbuf As ARGBBUF
+        Dim i, w, h, p, lx, ly, rc As Integer
 
         If pb2id = 0 Then
             With PicshowNew(picmemid).argbTranspPb1
@@ -458,29 +458,29 @@ Public Module imrGraphicModule
         w = x2 - x1 + 1 : h = y2 - y1 + 1
         p = w * h - 1
         Try
-            ReDim x.a(p)
-            ReDim x.r(p)
-            ReDim x.g(p)
-            ReDim x.b(p)
+            ReDim rectbuf.a(p)
+            ReDim rectbuf.r(p)
+            ReDim rectbuf.g(p)
+            ReDim rectbuf.b(p)
         Catch ex As Exception
-            x.a = Nothing : x.r = Nothing : x.g = Nothing : x.b = Nothing
+            rectbuf.a = Nothing : rectbuf.r = Nothing : rectbuf.g = Nothing : rectbuf.b = Nothing
             myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
             Exit Sub
         End Try
         ' The current pixels are read first so that only alpha changes when they are written back.
-        spox = im2argbbuf(im, x1, y1, w, h, x, alphastmp)
+        rc = im2argbbuf(im, x1, y1, w, h, rectbuf, alphastmp)
         For i = 0 To p
-            x.a(i) = CByte(alpha)
+            rectbuf.a(i) = CByte(alpha)
         Next
-        spox = imfromargbbuf(im, x1, y1, w, h, x, alphastmp)
+        rc = imfromargbbuf(im, x1, y1, w, h, rectbuf, alphastmp)
         If pb2id = 0 Then
             If picmemid >= 0 Then
                 Dim wimorg As Integer = im.Width
                 Dim himorg As Integer = im.Height
-                imrDLLcallModule.imrCbuf2toCbuf1(x, w, h, cbuf(picmemid), wimorg, himorg, x1, y1)
+                imrDLLcallModule.imrCbuf2toCbuf1(rectbuf, w, h, cbuf(picmemid), wimorg, himorg, x1, y1)
             End If
         End If
-        x.a = Nothing : x.r = Nothing : x.g = Nothing : x.b = Nothing
+        rectbuf.a = Nothing : rectbuf.r = Nothing : rectbuf.g = Nothing : rectbuf.b = Nothing
 
     End Sub
 
