@@ -645,13 +645,13 @@ Module imrDLLcallModule
     ''' <summary>
     ''' This uses the same Single round trip as bmp32read. w and h are only read.
     ''' </summary>
-    Public Function bmp32write(ByVal fnin As String, ByRef w As Integer, ByRef h As Integer, ByRef xdpi As Integer, ByRef ydpi As Integer, ByRef cbuf As ARGBBUF) As Integer
+    Public Function bmp32write(ByVal fnout As String, ByRef w As Integer, ByRef h As Integer, ByRef xdpi As Integer, ByRef ydpi As Integer, ByRef cbuf As ARGBBUF) As Integer
         Dim win As Integer = w
         Dim hin As Integer = h
         Dim rc As Integer
         Dim xdpis As Single = xdpi
         Dim ydpis As Single = ydpi
-        rc = imr_bmp32write(fnin, win, hin, xdpis, ydpis, _
+        rc = imr_bmp32write(fnout, win, hin, xdpis, ydpis, _
             cbuf.r(0), cbuf.g(0), cbuf.b(0), cbuf.a(0))
         ydpi = CType(ydpis, Integer)
         xdpi = CType(xdpis, Integer)
