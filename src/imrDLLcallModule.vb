@@ -645,13 +645,13 @@ Module imrDLLcallModule
     ''' <summary>
     ''' This uses the same Single round trip as bmp32read. w and h are only read.
     ''' </summary>
-    Public Function bmp32write(ByVal fnin As String, ByRef w As Integer, ByRef h As Integer, ByRef xdpi As Integer, ByRef ydpi As Integer, ByRef cbuf As ARGBBUF) As Integer
+    Public Function bmp32write(ByVal fnout As String, ByRef w As Integer, ByRef h As Integer, ByRef xdpi As Integer, ByRef ydpi As Integer, ByRef cbuf As ARGBBUF) As Integer
         Dim win As Integer = w
         Dim hin As Integer = h
         Dim rc As Integer
         Dim xdpis As Single = xdpi
         Dim ydpis As Single = ydpi
-        rc = imr_bmp32write(fnin, win, hin, xdpis, ydpis, _
+        rc = imr_bmp32write(fnout, win, hin, xdpis, ydpis, _
             cbuf.r(0), cbuf.g(0), cbuf.b(0), cbuf.a(0))
         ydpi = CType(ydpis, Integer)
         xdpi = CType(xdpis, Integer)
@@ -780,14 +780,10 @@ Module imrDLLcallModule
         Dim wimin, himin, picin As Integer
         Dim wimout, himout, picout As Integer
         Dim errmsg As String
-        Dim imok As Boolean
-        Dim screeninfobm As Bitmap
-        Dim pictureboximage As Bitmap
-        Dim pictureboximage32 As Bitmap
-        Dim pictureboximage32zoom As Bitmap
-        Dim wsizelimit As Single
+        Dim sizelimited As Boolean
+        Dim bmpout As Bitmap
+        Dim dpi As Single
         Dim rc As Integer
-        Dim picshownbr As Integer
         Dim cwb As ARGBBUF
         '
         picin = fn2picmemid(fnimin)
@@ -832,8 +828,8 @@ Module imrDLLcallModule
                 Return -66
             End If
             '
-            imok = getwhout(wimin, himin, wimout, himout)
-            rc = picshowNewandRGB(fnimout, wimout, himout, 3)
+            sizelimited = getwhout(wimin, himin, wimout, himout)
+            rc = picshowNewandRGB(fnimout, wimout, himout, PicSt.outputimage)
             If rc < 0 Then
                 cwa.r = Nothing
                 cwa.g = Nothing
@@ -844,7 +840,7 @@ Module imrDLLcallModule
             picout = rc
             ' When getwhout returns True, the input is first reduced or cropped into cwb at wimout
             ' by himout, and the filter runs on that.
-            If imok = True Then
+            If sizelimited = True Then
                 Dim picsizeout As Integer = wimout * himout - 1
                 Try
                     cwb.r = Nothing
@@ -915,18 +911,17 @@ Module imrDLLcallModule
             himin = PicshowNew(picin).Himorg
             ImInWDpi = PicshowNew(picin).pb1.Image.HorizontalResolution
             ImInHDpi = PicshowNew(picin).pb1.Image.VerticalResolution
-            picshownbr = Picnumnext
-            picout = picnum2picmemid_get(picshownbr)
+            picout = picnum2picmemid_get(Picnumnext)
             If picout < 0 Then
                 Return -66
             End If
             '
-            imok = getwhout(wimin, himin, wimout, himout)
-            rc = picshowNewandRGB(fnimout, wimout, himout, 3)
+            sizelimited = getwhout(wimin, himin, wimout, himout)
+            rc = picshowNewandRGB(fnimout, wimout, himout, PicSt.outputimage)
             If rc < 0 Then
                 Return rc
             End If
-            If imok = True Then
+            If sizelimited = True Then
                 Dim picsizeout As Integer = wimout * himout - 1
                 Try
                     cwb.r = Nothing
@@ -989,16 +984,16 @@ Module imrDLLcallModule
         If frmImrMain.cbImSizeLimit.Checked Then
             ' Val gives 0 for text that does not start with a number, so blank or invalid text
             ' falls back to the source resolution. Text such as 300dpi gives 300.
-            wsizelimit = Val(frmImrMain.tbDpi.Text)
-            screeninfobm = PicshowNew(picout).pb1.Image
-            If wsizelimit > 0.0# Then
-                screeninfobm.SetResolution(wsizelimit, wsizelimit)
+            dpi = Val(frmImrMain.tbDpi.Text)
+            bmpout = PicshowNew(picout).pb1.Image
+            If dpi > 0.0# Then
+                bmpout.SetResolution(dpi, dpi)
             Else
-                screeninfobm.SetResolution(ImInWDpi, ImInHDpi)
+                bmpout.SetResolution(ImInWDpi, ImInHDpi)
             End If
         Else
-            screeninfobm = PicshowNew(picout).pb1.Image
-            screeninfobm.SetResolution(ImInWDpi, ImInHDpi)
+            bmpout = PicshowNew(picout).pb1.Image
+            bmpout.SetResolution(ImInWDpi, ImInHDpi)
         End If
         ' When autoimdragdrop is True the new window is left hidden.
         If autoimdragdrop = True Then
@@ -1008,12 +1003,12 @@ Module imrDLLcallModule
         End If
         ' The window must still have picstate 3 here. It is then set to 1 and its id is returned.
         ii = PicshowNew(picout).picstate
-        If ii <> 3 Then
+        If ii <> PicSt.outputimage Then
             errmsg = "picstate: " & ii & " is wrong. check this."
             Call myMsgBox(errmsg, , "filgenpurp_memorfile() of imr")
             Return -3
         End If
-        PicshowNew(picout).picstate = 1
+        PicshowNew(picout).picstate = PicSt.procimage
         Return picout
     End Function
     'jimsize_limit
@@ -1108,7 +1103,7 @@ Module imrDLLcallModule
     End Function
     'jimrwhitebalance
     Public Function imrwhitebalance(ByRef cin As ARGBBUF, ByRef cout As ARGBBUF, ByVal w As Integer, ByVal h As Integer) As Integer
-        Dim abit, gbit, rc As Integer
+        Dim rc As Integer
         Dim rcorrx1024, bcorrx1024, wh As Integer
         ' A message left by an earlier engine call is shown first, titled as stored, before this
         ' call's own message is read below.
@@ -1177,7 +1172,7 @@ Module imrDLLcallModule
     'jimrPixValAv
     Public Function imrpixvalav(ByVal pixnum As Integer, ByRef cin As ARGBBUF, ByVal x As Integer, ByVal y As Integer, ByVal w As Integer, ByVal h As Integer) As Integer
         Dim rav, gav, bav, r, g, b, wh, rc, yv, j, i, tmp As Integer
-        Dim r1, g1, ttt As Double
+        Dim r1, g1 As Double
         '
         Static flag As Boolean
         ' bo1 has 257 slots, of which 0 to 255 are filled. Static keeps both bo1 and flag across
@@ -1192,8 +1187,7 @@ Module imrDLLcallModule
                 r1 = i
                 r1 /= 255.0#
                 If r1 > 0.0812 Then
-                    ttt = ((r1 + 0.099) / (1.099)) ^ (1 / 0.45)
-                    g1 = ttt
+                    g1 = ((r1 + 0.099) / (1.099)) ^ (1 / 0.45)
                 Else
                     g1 = r1 / 4.5
                 End If

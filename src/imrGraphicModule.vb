@@ -50,7 +50,7 @@ Public Module imrGraphicModule
 
     Public picmemidCopy As Integer
     Public picpb2idCopy As Integer
-    Private Const PICMEMIDMAX As Integer = 20
+    Private Const PICMEMIDMAX As Integer = PICSHOWMAX
     ''' <summary>
     ''' A bound of 20 gives 21 entries, for picmemid 0 to 20.
     ''' </summary>
@@ -220,8 +220,7 @@ Public Module imrGraphicModule
             ReDim cdib(w * h - 1)
         Catch ex As Exception
             cdib = Nothing
-            Dim errstr As String = ex.Message
-            myMsgBox(errstr, MsgBoxStyle.OkOnly, APPNAME)
+            myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
             Return -65
         End Try
         imrDLLcallModule.argb2dib4byte(cbuffer, cTransp, w, h, cdib)
@@ -266,8 +265,7 @@ Public Module imrGraphicModule
 
         Catch ex As Exception
             cdib = Nothing
-            Dim errstr As String = ex.Message
-            myMsgBox(errstr, MsgBoxStyle.OkOnly, APPNAME)
+            myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
             Return -68
         End Try
 
@@ -383,8 +381,8 @@ Public Module imrGraphicModule
     Public Sub imrSetRect(ByRef im As Image, ByVal c As BGRACOL, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal picmemid As Integer, ByVal pb2id As Integer)
 
         Dim alphastmp As BGRACOL
-        Dim x As ARGBBUF
-        Dim i, w, h, p, lx, ly, spox As Integer
+        Dim rectbuf As ARGBBUF
+        Dim i, w, h, p, lx, ly, rc As Integer
 
         If pb2id = 0 Then
             With PicshowNew(picmemid).argbTranspPb1
@@ -405,28 +403,27 @@ Public Module imrGraphicModule
         w = x2 - x1 + 1 : h = y2 - y1 + 1
         p = w * h - 1
         Try
-            ReDim x.a(p)
-            ReDim x.r(p)
-            ReDim x.g(p)
-            ReDim x.b(p)
+            ReDim rectbuf.a(p)
+            ReDim rectbuf.r(p)
+            ReDim rectbuf.g(p)
+            ReDim rectbuf.b(p)
         Catch ex As Exception
-            x.a = Nothing : x.r = Nothing : x.g = Nothing : x.b = Nothing
-            Dim errstr As String = ex.Message
-            myMsgBox(errstr, MsgBoxStyle.OkOnly, APPNAME)
+            rectbuf.a = Nothing : rectbuf.r = Nothing : rectbuf.g = Nothing : rectbuf.b = Nothing
+            myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
             Exit Sub
         End Try
         For i = 0 To p
-            x.a(i) = c.a : x.r(i) = c.r : x.g(i) = c.g : x.b(i) = c.b
+            rectbuf.a(i) = c.a : rectbuf.r(i) = c.r : rectbuf.g(i) = c.g : rectbuf.b(i) = c.b
         Next
-        spox = imfromargbbuf(im, x1, y1, w, h, x, alphastmp)
+        rc = imfromargbbuf(im, x1, y1, w, h, rectbuf, alphastmp)
         If pb2id = 0 Then
             If picmemid >= 0 Then
                 Dim wimorg As Integer = im.Width
                 Dim himorg As Integer = im.Height
-                imrDLLcallModule.imrCbuf2toCbuf1(x, w, h, cbuf(picmemid), wimorg, himorg, x1, y1)
+                imrDLLcallModule.imrCbuf2toCbuf1(rectbuf, w, h, cbuf(picmemid), wimorg, himorg, x1, y1)
             End If
         End If
-        x.a = Nothing : x.r = Nothing : x.g = Nothing : x.b = Nothing
+        rectbuf.a = Nothing : rectbuf.r = Nothing : rectbuf.g = Nothing : rectbuf.b = Nothing
     End Sub
 
     ''' <summary>
@@ -436,8 +433,8 @@ Public Module imrGraphicModule
     Public Sub imrSetRectAlpha(ByRef im As Image, ByVal alpha As Integer, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer, ByVal picmemid As Integer, ByVal pb2id As Integer)
 
         Dim alphastmp As BGRACOL
-        Dim x As ARGBBUF
-        Dim i, w, h, p, lx, ly, spox As Integer
+        Dim rectbuf As ARGBBUF
+        Dim i, w, h, p, lx, ly, rc As Integer
 
         If pb2id = 0 Then
             With PicshowNew(picmemid).argbTranspPb1
@@ -461,30 +458,29 @@ Public Module imrGraphicModule
         w = x2 - x1 + 1 : h = y2 - y1 + 1
         p = w * h - 1
         Try
-            ReDim x.a(p)
-            ReDim x.r(p)
-            ReDim x.g(p)
-            ReDim x.b(p)
+            ReDim rectbuf.a(p)
+            ReDim rectbuf.r(p)
+            ReDim rectbuf.g(p)
+            ReDim rectbuf.b(p)
         Catch ex As Exception
-            x.a = Nothing : x.r = Nothing : x.g = Nothing : x.b = Nothing
-            Dim errstr As String = ex.Message
-            myMsgBox(errstr, MsgBoxStyle.OkOnly, APPNAME)
+            rectbuf.a = Nothing : rectbuf.r = Nothing : rectbuf.g = Nothing : rectbuf.b = Nothing
+            myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
             Exit Sub
         End Try
         ' The current pixels are read first so that only alpha changes when they are written back.
-        spox = im2argbbuf(im, x1, y1, w, h, x, alphastmp)
+        rc = im2argbbuf(im, x1, y1, w, h, rectbuf, alphastmp)
         For i = 0 To p
-            x.a(i) = CByte(alpha)
+            rectbuf.a(i) = CByte(alpha)
         Next
-        spox = imfromargbbuf(im, x1, y1, w, h, x, alphastmp)
+        rc = imfromargbbuf(im, x1, y1, w, h, rectbuf, alphastmp)
         If pb2id = 0 Then
             If picmemid >= 0 Then
                 Dim wimorg As Integer = im.Width
                 Dim himorg As Integer = im.Height
-                imrDLLcallModule.imrCbuf2toCbuf1(x, w, h, cbuf(picmemid), wimorg, himorg, x1, y1)
+                imrDLLcallModule.imrCbuf2toCbuf1(rectbuf, w, h, cbuf(picmemid), wimorg, himorg, x1, y1)
             End If
         End If
-        x.a = Nothing : x.r = Nothing : x.g = Nothing : x.b = Nothing
+        rectbuf.a = Nothing : rectbuf.r = Nothing : rectbuf.g = Nothing : rectbuf.b = Nothing
 
     End Sub
 
@@ -793,11 +789,9 @@ Public Module imrGraphicModule
         v_x = x_cen - (xlp - xlz2) : v_y = y_cen - (ytp - ytz2)
         Dim v_x2, v_y2 As Double
         v_x2 = v_x * cc - v_y * ss : v_y2 = v_x * ss + v_y * cc
-        Dim xcen2, ycen2 As Double
-        xcen2 = x_cen : ycen2 = y_cen
 
-        l = CInt(xlz - (v_x2 - xcen2))
-        t = CInt(ytz - (v_y2 - ycen2))
+        l = CInt(xlz - (v_x2 - x_cen))
+        t = CInt(ytz - (v_y2 - y_cen))
 
         ' The offset is kept between wpanel1 - w and 0 so no gap shows at the panel edge. When the
         ' view is narrower than the panel, the offset is 0.
@@ -842,8 +836,8 @@ Public Module imrGraphicModule
             xcz = xczn / (-znew) : ycz = yczn / (-znew)
             ' Unary minus binds tighter than \, so this is (wim + (-znew) \ 2) \ (-znew), the
             ' reduced size rounded to the nearest pixel.
-            w2 = CInt((wim + -znew \ 2) \ (-znew))
-            h2 = CInt((him + -znew \ 2) \ (-znew))
+            w2 = (wim + -znew \ 2) \ (-znew)
+            h2 = (him + -znew \ 2) \ (-znew)
         End If
         pb1left = CInt((wpanel1 - 1) \ 2 - xcz)
         pb1top = CInt((hpanel1 - 1) \ 2 - ycz)
