@@ -7,7 +7,6 @@ Imports System.Windows.Forms
 Imports Microsoft.VisualBasic
 Imports System.IO
 Imports Microsoft.Win32
-Imports Shell32
 
 #End Region
 
