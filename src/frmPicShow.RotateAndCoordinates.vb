@@ -15,9 +15,6 @@ Partial Public Class frmPicShow
     ''' </summary>
     Function setpb2ZoomIfShown(ByRef pb2id As Integer) As Boolean
         Dim w, h As Integer
-        Dim ccol As Integer
-        Dim crow As Integer
-        Dim pb2idm1 As Integer
         Dim rcmn As imrRECTSTR
         Dim rcmn2 As imrRECTSTR
         Dim rS1 As imrRECTSTR
@@ -184,14 +181,11 @@ Partial Public Class frmPicShow
         Dim reti As Integer
         Dim w As Integer
         Dim h As Integer
-        Dim ccol As Integer
-        Dim crow As Integer
         Dim dpi_h, dpi_v As Integer
         Dim cmemdr As String
         Dim extstr As String
         Dim wz As Integer
         Dim hz As Integer
-        Dim img1 As System.Drawing.Image
         Dim cur As Cursor
 
         cur = frmImrMain.Cursor
@@ -578,7 +572,6 @@ Partial Public Class frmPicShow
     Private Sub frmPicShow_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Dim izm As Integer
         Dim pb2idm1 As Integer
-        Dim i As Integer
         Dim pb2id As Integer
         Dim ldmax As Integer
         Dim rdmax As Integer
@@ -707,21 +700,11 @@ Partial Public Class frmPicShow
         Dim yz As Integer
         Dim x As Integer
         Dim y As Integer
-        Dim mstr As String
-        Dim BGRSUM As Double
-        Dim i As Integer
-        Dim num As Integer
-        Dim pixval As Integer
         Dim R As Integer
         Dim G As Integer
         Dim B As Integer
         Dim A As Integer
-        Dim ccol As Integer
-        Dim crow As Integer
-        Dim izm As Integer
-        Dim ct As Integer
         Dim cndx As Integer
-        Dim v As Double
         Dim pc As Color
         Dim ret As Integer
 

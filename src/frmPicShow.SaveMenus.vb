@@ -398,7 +398,6 @@ Partial Public Class frmPicShow
 
             frmRectSetting.picmemid = picmemid
             frmRectSetting.Show()
-            Dim waitErr As Integer
             Try
                 ' Busy-waits while pumping messages so the rectangle form stays usable; the loop
                 ' ends only when frmRectSetting_picmemid becomes negative. An exception here is
@@ -407,7 +406,6 @@ Partial Public Class frmPicShow
                     My.Application.DoEvents()
                 End While
             Catch ex As Exception
-                waitErr = 1
             End Try
             frmRectSetting.Close()
             ' The result is whatever xywhRectFixedOK holds when the wait ends, so it must be set
