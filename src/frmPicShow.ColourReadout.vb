@@ -25,8 +25,7 @@ Partial Public Class frmPicShow
         ' window's picture.
         If Not (frmTranspCol.rbTargetCol.Checked Or frmTranspCol_picmemid = picmemid) Then Exit Sub
         With col
-            Dim ccc As Color = Color.FromArgb(255, .R, .G, .B)
-            frmTranspCol.lblColMouse.BackColor = ccc
+            frmTranspCol.lblColMouse.BackColor = Color.FromArgb(255, .R, .G, .B)
             frmTranspCol.lblCoordAndColor.Text = "(" & Formatnchar(4, xim, "0") & "," & Formatnchar(4, yim, "0") & ")->(" & Formatnchar(3, .A, "0") & "," & Formatnchar(3, .R, "0") & "," & Formatnchar(3, .G, "0") & "," & Formatnchar(3, .B, "0") & ")"
         End With
     End Sub

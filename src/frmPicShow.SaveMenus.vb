@@ -127,8 +127,7 @@ Partial Public Class frmPicShow
         current_cursor = frmImrMain.Cursor
         frmImrMain.Cursor = Cursors.WaitCursor
 
-        Dim frmset As String = "GIF"
-        frmImQuality.frmSet(frmset)
+        frmImQuality.frmSet("GIF")
         frmImQuality.ShowDialog()
 
         If ImQualityBeSet Then
@@ -149,8 +148,7 @@ Partial Public Class frmPicShow
         current_cursor = frmImrMain.Cursor
         frmImrMain.Cursor = Cursors.WaitCursor
 
-        Dim frmset As String = "JPG"
-        frmImQuality.frmSet(frmset)
+        frmImQuality.frmSet("JPG")
         frmImQuality.ShowDialog()
 
         If ImQualityBeSet Then
@@ -571,10 +569,8 @@ Partial Public Class frmPicShow
                 End If
                 ' Index 1 is the first filter entry, the one listing all six formats.
                 frmImrMain.SaveFileDialog1.FilterIndex = 1
-                Dim str1 As String
                 If DebugImagingriumExe > 0 Then
-                    str1 = "Just before SaveFileDialog1.ShowDialog()"
-                    myMsgBox(str1, MsgBoxStyle.OkOnly, APPNAME)
+                    myMsgBox("Just before SaveFileDialog1.ShowDialog()", MsgBoxStyle.OkOnly, APPNAME)
                 End If
                 dialogresFlag = frmImrMain.SaveFileDialog1.ShowDialog()
             Else 'NoSaveFileDialog=1 ---> No SaveFileDialog
@@ -589,9 +585,7 @@ Partial Public Class frmPicShow
             End If
 
         Catch ex As Exception
-            Dim serr1 As String
-            serr1 = ex.Message
-            myMsgBox(serr1, MsgBoxStyle.OkOnly, APPNAME)
+            myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
             imSave = False
             frmImrMain.Cursor = current_cursor
             imrFileNameDialogOpen = False
