@@ -34,7 +34,7 @@ Partial Public Class frmPicShow
         ' The default transparent key is opaque black, which layer 0 copies below.
         argbTranspPb1.A = 255 : argbTranspPb1.R = 0 : argbTranspPb1.G = 0 : argbTranspPb1.B = 0
         Select Case picstate
-            Case 4, 5
+            Case PicSt.loadedimage, 5
                 Dim extC As String
                 Dim pbim As System.Drawing.Bitmap
                 extC = UCase(fnExtension(pathname))
@@ -183,11 +183,11 @@ Partial Public Class frmPicShow
                         If picstate = 5 Then
                             picstate = 2
                         Else
-                            picstate = 4
+                            picstate = PicSt.loadedimage
                         End If
                         PicshowNewLoaded(picmemid) = picstate
                     Else
-                        picstate = -2 : PicshowNewLoaded(picmemid) = picstate
+                        picstate = PicSt.ERR : PicshowNewLoaded(picmemid) = picstate
                     End If
                 Else
                     If cultureCur = "ja-JP" Then
@@ -200,7 +200,7 @@ Partial Public Class frmPicShow
                     PicshowNewLoaded(picmemid) = -2
                 End If
 
-            Case 3
+            Case PicSt.outputimage
                 Dim pi As Image = pb1.Image
                 ret = setim2cbufAtPicShowInit(pi)
                 pb1.Image = pi
@@ -279,11 +279,11 @@ Partial Public Class frmPicShow
         ' States 2, 4 and 5 set the slot to 0 and the other listed states set it to -2. Unlisted
         ' states leave it unchanged.
         Select Case picstate
-            Case 2, 4, 5
+            Case 2, PicSt.loadedimage, 5
                 PicshowNewLoaded(picmemid) = 0
-            Case 1, 3, 6
+            Case PicSt.procimage, PicSt.outputimage, 6
                 PicshowNewLoaded(picmemid) = -2
-            Case -2, -1, 0
+            Case PicSt.ERR, PicSt.AFile, PicSt.ImFile
                 PicshowNewLoaded(picmemid) = -2
         End Select
 
@@ -291,7 +291,7 @@ Partial Public Class frmPicShow
         Dim i As Integer
         ' Other loaded windows of the same image size that show a pixel-value window get
         ' PixVal(-1, -1).
-        For i = 0 To 20
+        For i = 0 To PICSHOWMAX
             If i <> picmemid Then
                 With PicshowNew(i)
                     If PicshowNewLoaded(i) > 0 Then
@@ -525,7 +525,7 @@ Partial Public Class frmPicShow
             End Try
         End With
         ' Only states 4 and 5 copy pixels. Other states just get a buffer of the right size.
-        If picstate = 5 Or picstate = 4 Then
+        If picstate = 5 Or picstate = PicSt.loadedimage Then
             ret = im2argbbuf(im, 0, 0, w, h, cbuf(picmemid), argbTranspPb1)
             If ret < 0 Then
                 If cultureCur = "ja-JP" Then

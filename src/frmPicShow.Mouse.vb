@@ -264,7 +264,7 @@ Partial Public Class frmPicShow
             If isLeftMousebtnDownPB1 And .rbPixelSet.Checked And .rbPoint.Checked Then
                 ' For iColor 6 and above, r, g and b are sent as -1 instead of spinner values.
                 ' Alpha still comes from nudAlpha(iColor).
-                If .iColor >= 6 Then
+                If .iColor >= frmPixelGetSet.NPENM2 Then
                     r = -1 : g = -1 : b = -1
                 Else
                     r = .nudRed(.iColor).Value : g = .nudGreen(.iColor).Value : b = .nudBlue(.iColor).Value

@@ -300,7 +300,7 @@ Partial Public Class frmPicShow
         pathname = fnDelExtension(pathname) & cmemdr & "." & extstr
         metext = picname & " (" & Format(Wimorg, "0") & "," & Format(Himorg, "0") & ")"
         Text = metext
-        picstate = 1
+        picstate = PicSt.procimage
         ' The main window's input name box is updated only when this picture is the current input
         ' image.
         If picmemid = curImdisp.picmemid_in Then
@@ -781,7 +781,7 @@ Partial Public Class frmPicShow
                     With frmPixelGetSet
                         ' RGB is filled only for colour slots 0 to 5. Alpha is set for every slot,
                         ' and the tool then switches to set mode.
-                        If .iColor >= 0 And .iColor <= 5 Then
+                        If .iColor >= 0 And .iColor <= frmPixelGetSet.NPENM2 - 1 Then
                             .nudRed(.iColor).Value = R
                             .nudGreen(.iColor).Value = G
                             .nudBlue(.iColor).Value = B
@@ -797,7 +797,7 @@ Partial Public Class frmPicShow
                     With frmPixelGetSet
                         ' For slots 6 and above, R, G and B are passed as -1 and only the alpha
                         ' value comes from the slot.
-                        If .iColor >= 6 Then
+                        If .iColor >= frmPixelGetSet.NPENM2 Then
                             R = -1
                             G = -1
                             B = -1

@@ -39,7 +39,7 @@ Partial Public Class frmPicShow
         ' The size goes into the new name: if fnDelExtension gives "photo" and fnExtension gives
         ' "png", a 100 x 50 crop is named "photowh100x50.png".
         pathnameNew = imrfnstrModule.fnDelExtension(pathnameNew) & "wh" & wRect & "x" & hRect & "." & imrfnstrModule.fnExtension(pathnameNew)
-        Dim status As Integer = imrModule.picshowNewandRGB(pathnameNew, wRect, hRect, 3)
+        Dim status As Integer = imrModule.picshowNewandRGB(pathnameNew, wRect, hRect, imrModule.PicSt.outputimage)
         If status < 0 Then
             ' Releases the reserved slot: picnum -1 and loaded flag -2.
             imrModule.Picmemid2Picnum(picmemidnext) = -1 : imrModule.PicshowNewLoaded(picmemidnext) = -2 : Return status
@@ -80,7 +80,7 @@ Partial Public Class frmPicShow
             status = imrGraphicModule.im2argbbuf(.pb1.Image, 0, 0, wRect, hRect, cbuf(picmemidnext), .argbTranspPb1)
             .pb1.Visible = True
             .Visible = True
-            .picstate = 1
+            .picstate = imrModule.PicSt.procimage
         End With
         ' The loaded flag is set to 1 only after the image, buffer and visibility are ready.
         imrModule.PicshowNewLoaded(picmemidnext) = 1
@@ -107,7 +107,7 @@ Partial Public Class frmPicShow
             Return -66
         End If
         Dim pathnameNew As String = imrModule.PicshowNew(picmemid).pb2pathname(pb2id)
-        Dim status As Integer = imrModule.picshowNewandRGB(pathnameNew, Wimorg, Himorg, 3)
+        Dim status As Integer = imrModule.picshowNewandRGB(pathnameNew, Wimorg, Himorg, imrModule.PicSt.outputimage)
         If status < 0 Then
             imrModule.Picmemid2Picnum(picmemidnext) = -1 : imrModule.PicshowNewLoaded(picmemidnext) = -2 : Return status
         End If
@@ -117,7 +117,7 @@ Partial Public Class frmPicShow
             status = imrGraphicModule.im2argbbuf(.pb1.Image, 0, 0, Wimorg, Himorg, cbuf(picmemidnext), .argbTranspPb1)
             .pb1.Visible = True
             .Visible = True
-            .picstate = 1
+            .picstate = imrModule.PicSt.procimage
         End With
         imrModule.PicshowNewLoaded(picmemidnext) = 1
         Return picmemidnext
