@@ -392,9 +392,9 @@ Partial Public Class frmPicShow
         curImdisp.picnum_in = picnum
         My.Settings.wFrmPicShow = Me.Width
         My.Settings.hFrmPicShow = Me.Height
-        Dim wdummy, hdummy, kdummy, bitdummy As Integer 'not used, just for function state bmp or jpg usage
+        Dim statedummy, numdummy, wdummy, hdummy As Integer 'not used, just for function state bmp or jpg usage
         With frmImrMain
-            .tbImFileInfo.Text = .checkpicstate(picname, wdummy, hdummy, kdummy, bitdummy)
+            .tbImFileInfo.Text = .checkpicstate(picname, statedummy, numdummy, wdummy, hdummy)
             .addDPI2tbImFileInfo(picmemid) '20130219
         End With
     End Sub

@@ -649,7 +649,7 @@ Partial Public Class frmPicShow
 		Dim bmp1 As System.Drawing.Bitmap
 		Dim bufs As imrGraphicModule.ARGBBUF
 		Dim dirname As String
-		Dim ipb2, w, h, ww, hh, bufsize As Integer
+		Dim ipb2, w, h, status, zoom, bufsize As Integer
 		Dim g As System.Drawing.Graphics
 		
 		' Mono says it holds an image yet GetImage gives Nothing; the overlay id taken below then
@@ -732,7 +732,7 @@ Partial Public Class frmPicShow
 		
 		
 		With bmp1
-			ww = imrGraphicModule.im2argbbuf(bmp1, 0, 0, w, h, bufs, argbTranspPb2(ipb2))
+			status = imrGraphicModule.im2argbbuf(bmp1, 0, 0, w, h, bufs, argbTranspPb2(ipb2))
 		End With
 		
 		
@@ -743,24 +743,24 @@ Partial Public Class frmPicShow
 		
 		
 		If pb1disp_zoom > 0 Then
-			hh = pb1disp_zoom
+			zoom = pb1disp_zoom
 		Else
-			hh = 1
+			zoom = 1
 		End If
 		' Each paste starts 8 zoom units right and 4 down from the last, wrapping below 40. At
 		' zoom 1, left runs 0, 8, ..., 32, 0 and top runs 0, 4, ..., 36, 0.
-		pb2startLeft = (pb2startLeft + 8 * hh) Mod (40 * hh)
-		pb2startTop = (pb2startTop + 4 * hh) Mod (40 * hh)
-		If pb2startTop > 40 * hh Then
+		pb2startLeft = (pb2startLeft + 8 * zoom) Mod (40 * zoom)
+		pb2startTop = (pb2startTop + 4 * zoom) Mod (40 * zoom)
+		If pb2startTop > 40 * zoom Then
 			pb2startLeft = 0
 			pb2startTop = 0
 		End If
 		' The start point is kept inside the picture and snapped to the pixel grid.
-		If pb2startLeft > pb1Width - hh Then
-			pb2startLeft = xim2zoom(ximfromzoom(pb1Width - hh))
+		If pb2startLeft > pb1Width - zoom Then
+			pb2startLeft = xim2zoom(ximfromzoom(pb1Width - zoom))
 		End If
-		If pb2startTop > pb1Height - hh Then
-			pb2startTop = xim2zoom(ximfromzoom(pb1Height - hh))
+		If pb2startTop > pb1Height - zoom Then
+			pb2startTop = xim2zoom(ximfromzoom(pb1Height - zoom))
 		End If
 		
 		

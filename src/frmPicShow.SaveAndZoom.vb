@@ -458,12 +458,12 @@ Partial Public Class frmPicShow
         ' Returns the first installed encoder whose MIME type matches exactly, or Nothing when
         ' none does.
         Dim i As Integer
-        Dim j As System.Drawing.Imaging.ImageCodecInfo() = _
+        Dim encoders As System.Drawing.Imaging.ImageCodecInfo() = _
                 System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()
 
-        For i = 0 To j.Length - 1
-            If j(i).MimeType = mineType Then
-                Return j(i)
+        For i = 0 To encoders.Length - 1
+            If encoders(i).MimeType = mineType Then
+                Return encoders(i)
             End If
         Next i
         Return Nothing

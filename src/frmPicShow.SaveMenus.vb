@@ -283,9 +283,7 @@ Partial Public Class frmPicShow
 
         Dim pb1parentWdisp, pb1parentHdisp As Integer
         Dim pb1Wdisp, pb1Hdisp As Integer
-        ' These locals hide the pb1Left and pb1Top fields, so every read of the scroll offset in
-        ' this function must use Me.; the locals hold the negated offsets, not the fields.
-        Dim pb1Left, pb1Top As Integer
+        Dim xleftzoom, yupperzoom As Integer
 
         Dim xleft, yupper As Integer
         Dim xright, ylower As Integer
@@ -328,15 +326,15 @@ Partial Public Class frmPicShow
                 pb1Wdisp = pb1parentWdisp
                 pb1Hdisp = pb1parentHdisp
 
-                pb1Left = (-Me.pb1Left)
-                pb1Top = (-Me.pb1Top)
+                xleftzoom = (-Me.pb1Left)
+                yupperzoom = (-Me.pb1Top)
 
-                xleft = ximfromzoom(pb1Left)
-                yupper = yimfromzoom(pb1Top)
+                xleft = ximfromzoom(xleftzoom)
+                yupper = yimfromzoom(yupperzoom)
 
-                xright = pb1Left + pb1Wdisp - 1
+                xright = xleftzoom + pb1Wdisp - 1
                 xright = ximfromzoom(xright)
-                ylower = pb1Top + pb1Hdisp - 1
+                ylower = yupperzoom + pb1Hdisp - 1
                 ylower = yimfromzoom(ylower)
 
                 Me.xRect = xleft
@@ -354,15 +352,15 @@ Partial Public Class frmPicShow
             pb1Wdisp = pb1parentWdisp
             pb1Hdisp = pb1parentHdisp
 
-            pb1Left = (-Me.pb1Left)
-            pb1Top = (-Me.pb1Top)
+            xleftzoom = (-Me.pb1Left)
+            yupperzoom = (-Me.pb1Top)
 
-            xleft = ximfromzoom(pb1Left)
-            yupper = yimfromzoom(pb1Top)
+            xleft = ximfromzoom(xleftzoom)
+            yupper = yimfromzoom(yupperzoom)
 
-            xright = pb1Left + pb1Wdisp - 1
+            xright = xleftzoom + pb1Wdisp - 1
             Me.wRect = ximfromzoom(xright) - xleft + 1
-            ylower = pb1Top + pb1Hdisp - 1
+            ylower = yupperzoom + pb1Hdisp - 1
             Me.hRect = yimfromzoom(ylower) - yupper + 1
 
             Me.xRect = xleft
@@ -495,7 +493,7 @@ Partial Public Class frmPicShow
         Dim strmsg As String
         Dim strttl As String
 
-        Dim pcheight, pcwidth, pcBitsPerPixel, imresolution As Integer
+        Dim pcstate, pcnum, pcwidth, pcheight As Integer
 
         pfn = fnPathOnly(pathname)
         ' A missing folder lets the user rebuild pathname with ext from fnPathExitingOnly.
@@ -652,7 +650,7 @@ Partial Public Class frmPicShow
         If curImdisp.picmemid_in = picmemid Then
             If imSave AndAlso Not imTrimmingForSaveOrNewImON Then
                 With frmImrMain
-                    .tbImFileInfo.Text = .checkpicstate(picname, pcheight, pcwidth, pcBitsPerPixel, imresolution)
+                    .tbImFileInfo.Text = .checkpicstate(picname, pcstate, pcnum, pcwidth, pcheight)
                     .addDPI2tbImFileInfo(picmemid)
                 End With
             End If

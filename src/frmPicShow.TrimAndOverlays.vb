@@ -183,7 +183,7 @@ Partial Public Class frmPicShow
             Dim status As Integer
             If isLeftMousebtnDownPB2i And .imProcType = frmImrMain.IPTYPE.WHITEBALANCE And .rbWBPixels.Checked And .WBClickON Then
                 Dim argbpb2 As imrGraphicModule.ARGBBUF
-                Dim argbTranspPb2 As imrGraphicModule.BGRACOL
+                Dim argbTransp_tmp As imrGraphicModule.BGRACOL
                 ' A large overlay can make this allocation throw; the arrays are cleared and the
                 ' handler returns before any other tool sees the click.
                 Try
@@ -197,7 +197,7 @@ Partial Public Class frmPicShow
                     imrModule.myMsgBox(ex.Message, VB.MsgBoxStyle.OkOnly, imrModule.APPNAME) : Return
                 End Try
                 With pb2(pb2id_curMDown)
-                    imrGraphicModule.im2argbbuf(.Image, 0, 0, wimpb2, himpb2, argbpb2, argbTranspPb2)
+                    imrGraphicModule.im2argbbuf(.Image, 0, 0, wimpb2, himpb2, argbpb2, argbTransp_tmp)
                 End With
                 '--- Calculate avWBSet[0 <= 255] for the selected pixels in the pb2(pb2id_curMDown)
                 status = imrDLLcallModule.imrpixvalav(.nudWBPixels.Value, argbpb2, xpb2im, ypb2im, wimpb2, himpb2)
