@@ -264,7 +264,7 @@ Partial Public Class frmPicShow
             If isLeftMousebtnDownPB1 And .rbPixelSet.Checked And .rbPoint.Checked Then
                 ' For iColor 6 and above, r, g and b are sent as -1 instead of spinner values.
                 ' Alpha still comes from nudAlpha(iColor).
-                If .iColor >= 6 Then
+                If .iColor >= frmPixelGetSet.NPENM2 Then
                     r = -1 : g = -1 : b = -1
                 Else
                     r = .nudRed(.iColor).Value : g = .nudGreen(.iColor).Value : b = .nudBlue(.iColor).Value
@@ -392,9 +392,9 @@ Partial Public Class frmPicShow
         curImdisp.picnum_in = picnum
         My.Settings.wFrmPicShow = Me.Width
         My.Settings.hFrmPicShow = Me.Height
-        Dim wdummy, hdummy, kdummy, bitdummy As Integer 'not used, just for function state bmp or jpg usage
+        Dim statedummy, numdummy, wdummy, hdummy As Integer 'not used, just for function state bmp or jpg usage
         With frmImrMain
-            .tbImFileInfo.Text = .checkpicstate(picname, wdummy, hdummy, kdummy, bitdummy)
+            .tbImFileInfo.Text = .checkpicstate(picname, statedummy, numdummy, wdummy, hdummy)
             .addDPI2tbImFileInfo(picmemid) '20130219
         End With
     End Sub

@@ -15,9 +15,6 @@ Partial Public Class frmPicShow
     ''' </summary>
     Function setpb2ZoomIfShown(ByRef pb2id As Integer) As Boolean
         Dim w, h As Integer
-        Dim ccol As Integer
-        Dim crow As Integer
-        Dim pb2idm1 As Integer
         Dim rcmn As imrRECTSTR
         Dim rcmn2 As imrRECTSTR
         Dim rS1 As imrRECTSTR
@@ -184,14 +181,11 @@ Partial Public Class frmPicShow
         Dim reti As Integer
         Dim w As Integer
         Dim h As Integer
-        Dim ccol As Integer
-        Dim crow As Integer
         Dim dpi_h, dpi_v As Integer
         Dim cmemdr As String
         Dim extstr As String
         Dim wz As Integer
         Dim hz As Integer
-        Dim img1 As System.Drawing.Image
         Dim cur As Cursor
 
         cur = frmImrMain.Cursor
@@ -306,7 +300,7 @@ Partial Public Class frmPicShow
         pathname = fnDelExtension(pathname) & cmemdr & "." & extstr
         metext = picname & " (" & Format(Wimorg, "0") & "," & Format(Himorg, "0") & ")"
         Text = metext
-        picstate = 1
+        picstate = PicSt.procimage
         ' The main window's input name box is updated only when this picture is the current input
         ' image.
         If picmemid = curImdisp.picmemid_in Then
@@ -578,7 +572,6 @@ Partial Public Class frmPicShow
     Private Sub frmPicShow_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Dim izm As Integer
         Dim pb2idm1 As Integer
-        Dim i As Integer
         Dim pb2id As Integer
         Dim ldmax As Integer
         Dim rdmax As Integer
@@ -707,21 +700,11 @@ Partial Public Class frmPicShow
         Dim yz As Integer
         Dim x As Integer
         Dim y As Integer
-        Dim mstr As String
-        Dim BGRSUM As Double
-        Dim i As Integer
-        Dim num As Integer
-        Dim pixval As Integer
         Dim R As Integer
         Dim G As Integer
         Dim B As Integer
         Dim A As Integer
-        Dim ccol As Integer
-        Dim crow As Integer
-        Dim izm As Integer
-        Dim ct As Integer
         Dim cndx As Integer
-        Dim v As Double
         Dim pc As Color
         Dim ret As Integer
 
@@ -798,7 +781,7 @@ Partial Public Class frmPicShow
                     With frmPixelGetSet
                         ' RGB is filled only for colour slots 0 to 5. Alpha is set for every slot,
                         ' and the tool then switches to set mode.
-                        If .iColor >= 0 And .iColor <= 5 Then
+                        If .iColor >= 0 And .iColor <= frmPixelGetSet.NPENM2 - 1 Then
                             .nudRed(.iColor).Value = R
                             .nudGreen(.iColor).Value = G
                             .nudBlue(.iColor).Value = B
@@ -814,7 +797,7 @@ Partial Public Class frmPicShow
                     With frmPixelGetSet
                         ' For slots 6 and above, R, G and B are passed as -1 and only the alpha
                         ' value comes from the slot.
-                        If .iColor >= 6 Then
+                        If .iColor >= frmPixelGetSet.NPENM2 Then
                             R = -1
                             G = -1
                             B = -1

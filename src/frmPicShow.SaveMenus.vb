@@ -127,8 +127,7 @@ Partial Public Class frmPicShow
         current_cursor = frmImrMain.Cursor
         frmImrMain.Cursor = Cursors.WaitCursor
 
-        Dim frmset As String = "GIF"
-        frmImQuality.frmSet(frmset)
+        frmImQuality.frmSet("GIF")
         frmImQuality.ShowDialog()
 
         If ImQualityBeSet Then
@@ -149,8 +148,7 @@ Partial Public Class frmPicShow
         current_cursor = frmImrMain.Cursor
         frmImrMain.Cursor = Cursors.WaitCursor
 
-        Dim frmset As String = "JPG"
-        frmImQuality.frmSet(frmset)
+        frmImQuality.frmSet("JPG")
         frmImQuality.ShowDialog()
 
         If ImQualityBeSet Then
@@ -285,9 +283,7 @@ Partial Public Class frmPicShow
 
         Dim pb1parentWdisp, pb1parentHdisp As Integer
         Dim pb1Wdisp, pb1Hdisp As Integer
-        ' These locals hide the pb1Left and pb1Top fields, so every read of the scroll offset in
-        ' this function must use Me.; the locals hold the negated offsets, not the fields.
-        Dim pb1Left, pb1Top As Integer
+        Dim xleftzoom, yupperzoom As Integer
 
         Dim xleft, yupper As Integer
         Dim xright, ylower As Integer
@@ -330,15 +326,15 @@ Partial Public Class frmPicShow
                 pb1Wdisp = pb1parentWdisp
                 pb1Hdisp = pb1parentHdisp
 
-                pb1Left = (-Me.pb1Left)
-                pb1Top = (-Me.pb1Top)
+                xleftzoom = (-Me.pb1Left)
+                yupperzoom = (-Me.pb1Top)
 
-                xleft = ximfromzoom(pb1Left)
-                yupper = yimfromzoom(pb1Top)
+                xleft = ximfromzoom(xleftzoom)
+                yupper = yimfromzoom(yupperzoom)
 
-                xright = pb1Left + pb1Wdisp - 1
+                xright = xleftzoom + pb1Wdisp - 1
                 xright = ximfromzoom(xright)
-                ylower = pb1Top + pb1Hdisp - 1
+                ylower = yupperzoom + pb1Hdisp - 1
                 ylower = yimfromzoom(ylower)
 
                 Me.xRect = xleft
@@ -356,15 +352,15 @@ Partial Public Class frmPicShow
             pb1Wdisp = pb1parentWdisp
             pb1Hdisp = pb1parentHdisp
 
-            pb1Left = (-Me.pb1Left)
-            pb1Top = (-Me.pb1Top)
+            xleftzoom = (-Me.pb1Left)
+            yupperzoom = (-Me.pb1Top)
 
-            xleft = ximfromzoom(pb1Left)
-            yupper = yimfromzoom(pb1Top)
+            xleft = ximfromzoom(xleftzoom)
+            yupper = yimfromzoom(yupperzoom)
 
-            xright = pb1Left + pb1Wdisp - 1
+            xright = xleftzoom + pb1Wdisp - 1
             Me.wRect = ximfromzoom(xright) - xleft + 1
-            ylower = pb1Top + pb1Hdisp - 1
+            ylower = yupperzoom + pb1Hdisp - 1
             Me.hRect = yimfromzoom(ylower) - yupper + 1
 
             Me.xRect = xleft
@@ -398,7 +394,6 @@ Partial Public Class frmPicShow
 
             frmRectSetting.picmemid = picmemid
             frmRectSetting.Show()
-            Dim waitErr As Integer
             Try
                 ' Busy-waits while pumping messages so the rectangle form stays usable; the loop
                 ' ends only when frmRectSetting_picmemid becomes negative. An exception here is
@@ -407,7 +402,6 @@ Partial Public Class frmPicShow
                     My.Application.DoEvents()
                 End While
             Catch ex As Exception
-                waitErr = 1
             End Try
             frmRectSetting.Close()
             ' The result is whatever xywhRectFixedOK holds when the wait ends, so it must be set
@@ -499,7 +493,7 @@ Partial Public Class frmPicShow
         Dim strmsg As String
         Dim strttl As String
 
-        Dim pcheight, pcwidth, pcBitsPerPixel, imresolution As Integer
+        Dim pcstate, pcnum, pcwidth, pcheight As Integer
 
         pfn = fnPathOnly(pathname)
         ' A missing folder lets the user rebuild pathname with ext from fnPathExitingOnly.
@@ -573,10 +567,8 @@ Partial Public Class frmPicShow
                 End If
                 ' Index 1 is the first filter entry, the one listing all six formats.
                 frmImrMain.SaveFileDialog1.FilterIndex = 1
-                Dim str1 As String
                 If DebugImagingriumExe > 0 Then
-                    str1 = "Just before SaveFileDialog1.ShowDialog()"
-                    myMsgBox(str1, MsgBoxStyle.OkOnly, APPNAME)
+                    myMsgBox("Just before SaveFileDialog1.ShowDialog()", MsgBoxStyle.OkOnly, APPNAME)
                 End If
                 dialogresFlag = frmImrMain.SaveFileDialog1.ShowDialog()
             Else 'NoSaveFileDialog=1 ---> No SaveFileDialog
@@ -591,9 +583,7 @@ Partial Public Class frmPicShow
             End If
 
         Catch ex As Exception
-            Dim serr1 As String
-            serr1 = ex.Message
-            myMsgBox(serr1, MsgBoxStyle.OkOnly, APPNAME)
+            myMsgBox(ex.Message, MsgBoxStyle.OkOnly, APPNAME)
             imSave = False
             frmImrMain.Cursor = current_cursor
             imrFileNameDialogOpen = False
@@ -660,7 +650,7 @@ Partial Public Class frmPicShow
         If curImdisp.picmemid_in = picmemid Then
             If imSave AndAlso Not imTrimmingForSaveOrNewImON Then
                 With frmImrMain
-                    .tbImFileInfo.Text = .checkpicstate(picname, pcheight, pcwidth, pcBitsPerPixel, imresolution)
+                    .tbImFileInfo.Text = .checkpicstate(picname, pcstate, pcnum, pcwidth, pcheight)
                     .addDPI2tbImFileInfo(picmemid)
                 End With
             End If

@@ -39,7 +39,7 @@ Partial Public Class frmPicShow
         ' The size goes into the new name: if fnDelExtension gives "photo" and fnExtension gives
         ' "png", a 100 x 50 crop is named "photowh100x50.png".
         pathnameNew = imrfnstrModule.fnDelExtension(pathnameNew) & "wh" & wRect & "x" & hRect & "." & imrfnstrModule.fnExtension(pathnameNew)
-        Dim status As Integer = imrModule.picshowNewandRGB(pathnameNew, wRect, hRect, 3)
+        Dim status As Integer = imrModule.picshowNewandRGB(pathnameNew, wRect, hRect, imrModule.PicSt.outputimage)
         If status < 0 Then
             ' Releases the reserved slot: picnum -1 and loaded flag -2.
             imrModule.Picmemid2Picnum(picmemidnext) = -1 : imrModule.PicshowNewLoaded(picmemidnext) = -2 : Return status
@@ -80,7 +80,7 @@ Partial Public Class frmPicShow
             status = imrGraphicModule.im2argbbuf(.pb1.Image, 0, 0, wRect, hRect, cbuf(picmemidnext), .argbTranspPb1)
             .pb1.Visible = True
             .Visible = True
-            .picstate = 1
+            .picstate = imrModule.PicSt.procimage
         End With
         ' The loaded flag is set to 1 only after the image, buffer and visibility are ready.
         imrModule.PicshowNewLoaded(picmemidnext) = 1
@@ -107,7 +107,7 @@ Partial Public Class frmPicShow
             Return -66
         End If
         Dim pathnameNew As String = imrModule.PicshowNew(picmemid).pb2pathname(pb2id)
-        Dim status As Integer = imrModule.picshowNewandRGB(pathnameNew, Wimorg, Himorg, 3)
+        Dim status As Integer = imrModule.picshowNewandRGB(pathnameNew, Wimorg, Himorg, imrModule.PicSt.outputimage)
         If status < 0 Then
             imrModule.Picmemid2Picnum(picmemidnext) = -1 : imrModule.PicshowNewLoaded(picmemidnext) = -2 : Return status
         End If
@@ -117,7 +117,7 @@ Partial Public Class frmPicShow
             status = imrGraphicModule.im2argbbuf(.pb1.Image, 0, 0, Wimorg, Himorg, cbuf(picmemidnext), .argbTranspPb1)
             .pb1.Visible = True
             .Visible = True
-            .picstate = 1
+            .picstate = imrModule.PicSt.procimage
         End With
         imrModule.PicshowNewLoaded(picmemidnext) = 1
         Return picmemidnext
@@ -183,7 +183,7 @@ Partial Public Class frmPicShow
             Dim status As Integer
             If isLeftMousebtnDownPB2i And .imProcType = frmImrMain.IPTYPE.WHITEBALANCE And .rbWBPixels.Checked And .WBClickON Then
                 Dim argbpb2 As imrGraphicModule.ARGBBUF
-                Dim argbTranspPb2 As imrGraphicModule.BGRACOL
+                Dim argbTransp_tmp As imrGraphicModule.BGRACOL
                 ' A large overlay can make this allocation throw; the arrays are cleared and the
                 ' handler returns before any other tool sees the click.
                 Try
@@ -197,7 +197,7 @@ Partial Public Class frmPicShow
                     imrModule.myMsgBox(ex.Message, VB.MsgBoxStyle.OkOnly, imrModule.APPNAME) : Return
                 End Try
                 With pb2(pb2id_curMDown)
-                    imrGraphicModule.im2argbbuf(.Image, 0, 0, wimpb2, himpb2, argbpb2, argbTranspPb2)
+                    imrGraphicModule.im2argbbuf(.Image, 0, 0, wimpb2, himpb2, argbpb2, argbTransp_tmp)
                 End With
                 '--- Calculate avWBSet[0 <= 255] for the selected pixels in the pb2(pb2id_curMDown)
                 status = imrDLLcallModule.imrpixvalav(.nudWBPixels.Value, argbpb2, xpb2im, ypb2im, wimpb2, himpb2)
