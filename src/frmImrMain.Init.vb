@@ -638,13 +638,13 @@ Partial Public Class frmImrMain
     Private Sub OpenFileDialog1_FileOk(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OpenFileDialog1.FileOk
         Dim fn As String
         Dim imstate As PicSt
+        Dim imnum As Integer
         Dim imwidth As Integer
         Dim imheight As Integer
-        Dim imdepth As Integer
         fn = OpenFileDialog1.FileName
         tbImInFN.Text = fn
-        ' The result is kept in imfileinfo_priv. Width, height and depth are not used here.
-        imfileinfo_priv = checkpicstate(fn, imstate, imwidth, imheight, imdepth)
+        ' The result is kept in imfileinfo_priv. The number, width and height are not used here.
+        imfileinfo_priv = checkpicstate(fn, imstate, imnum, imwidth, imheight)
         tbImFileInfo_write(imstate, imfileinfo_priv)
     End Sub
 
@@ -653,11 +653,11 @@ Partial Public Class frmImrMain
     ''' </summary>
     Private Sub tbImFileInfo_write_no_arg()
         Dim imstate As PicSt
+        Dim imnum As Integer
         Dim imwidth As Integer
         Dim imheight As Integer
-        Dim imdepth As Integer
         Dim imfileinfo As String
-        imfileinfo = checkpicstate(tbImInFN.Text, imstate, imwidth, imheight, imdepth)
+        imfileinfo = checkpicstate(tbImInFN.Text, imstate, imnum, imwidth, imheight)
         tbImFileInfo_write(imstate, imfileinfo)
     End Sub
 End Class
