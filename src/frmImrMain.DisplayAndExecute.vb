@@ -311,7 +311,6 @@ Partial Public Class frmImrMain
 
             Case Else
                 chkpredisp1.fn = ""
-                imfileinfo_priv = imfileinfo_priv
                 tbImFileInfo_write(picstate, imfileinfo_priv)
 
                 If cultureCur = "ja-JP" Then

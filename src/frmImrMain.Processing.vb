@@ -569,7 +569,6 @@ moretonemapping:
             dr.curveon = 2 + dr.curveon
         Else
             dr.c3out = cd2AUT
-            dr.curveon = dr.curveon
         End If
         ' The range stays on without a curve whenever the input limits were moved in from 0 or 1.
         If dr.curveon > 0 Then

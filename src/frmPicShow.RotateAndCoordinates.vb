@@ -220,7 +220,6 @@ Partial Public Class frmPicShow
             ' narrower than the panel, the result is positive and is clamped to 0.
             pb1Left = Panel1.Width - w - pb1Left
             If pb1Left > 0 Then pb1Left = 0
-            pb1Top = pb1Top
             cmemdr = "rh"
         ElseIf d < -179.9999999999 And d > -180.0000000001 Then
             Wimorg = wz
