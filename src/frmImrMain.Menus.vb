@@ -365,14 +365,12 @@ Partial Public Class frmImrMain
                 msgtitle = "imagingrium: 画像消去"
                 msgan = myMsgBox(msg, msgbtn, msgtitle)
             Else
-                ' The variable names are swapped in this branch, but the message text is still
-                ' passed first and the title last, as in the Japanese branch.
-                msgtitle = "Will you delete all of the images?" & _
+                msg = "Will you delete all of the images?" & _
                 vbCrLf & vbCrLf & "The number of displayed images: " & CStr(i) & _
                 vbCrLf & "The number of minimized images: " & CStr(m)
                 msgbtn = MsgBoxStyle.OkCancel
-                msg = "imagingrium: Delete Images"
-                msgan = myMsgBox(msgtitle, msgbtn, msg)
+                msgtitle = "imagingrium: Delete Images"
+                msgan = myMsgBox(msg, msgbtn, msgtitle)
             End If
             ' Only a result of 1 closes the windows; any other answer leaves them all open.
             If msgan = MsgBoxResult.Ok Then
@@ -385,15 +383,15 @@ Partial Public Class frmImrMain
             End If
         Else
             If cultureCur = "ja-JP" Then
-                msgtitle = "表示画像が存在しません。"
+                msg = "表示画像が存在しません。"
                 msgbtn = MsgBoxStyle.OkOnly
-                msg = "imagingrium: 画像消去"
-                myMsgBox(msgtitle, msgbtn, msg)
+                msgtitle = "imagingrium: 画像消去"
+                myMsgBox(msg, msgbtn, msgtitle)
             Else
-                msgtitle = "There is no image to be deleted."
+                msg = "There is no image to be deleted."
                 msgbtn = MsgBoxStyle.OkOnly
-                msg = "imagingrium: Delete Images"
-                myMsgBox(msgtitle, msgbtn, msg)
+                msgtitle = "imagingrium: Delete Images"
+                myMsgBox(msg, msgbtn, msgtitle)
             End If
         End If
     End Sub
@@ -644,10 +642,10 @@ Partial Public Class frmImrMain
                 msgtitle = "imr: 画像保存処理"
                 myMsgBox(msg, msgbtn, msgtitle)
             Else
-                msgtitle = "Any image file is not selected."
+                msg = "Any image file is not selected."
                 msgbtn = MsgBoxStyle.OkOnly
-                msg = "imr: Image Saving Process"
-                myMsgBox(msgtitle, msgbtn, msg)
+                msgtitle = "imr: Image Saving Process"
+                myMsgBox(msg, msgbtn, msgtitle)
             End If
         End If
 
@@ -676,10 +674,10 @@ Partial Public Class frmImrMain
                 msgtitle = "imr: 画像保存処理"
                 myMsgBox(msg, msgbtn, msgtitle)
             Else
-                msgtitle = "Any image file is not selected."
+                msg = "Any image file is not selected."
                 msgbtn = MsgBoxStyle.OkOnly
-                msg = "imr: Image Saving Process"
-                myMsgBox(msgtitle, msgbtn, msg)
+                msgtitle = "imr: Image Saving Process"
+                myMsgBox(msg, msgbtn, msgtitle)
             End If
         End If
     End Sub
