@@ -491,7 +491,6 @@ Partial Public Class frmPicShow
         Dim pfn As String
         Dim amsgbox As Integer
         Dim strmsg As String
-        Dim strttl As String
 
         Dim pcstate, pcnum, pcwidth, pcheight As Integer
 
@@ -505,9 +504,9 @@ Partial Public Class frmPicShow
                                     MsgBoxStyle.OkCancel, _
                                     "imr: ファイルパスエラー")
             Else
-                strttl = "The selected file place doesn't exist." & vbCrLf & _
+                strmsg = "The selected file place doesn't exist." & vbCrLf & _
                 "Will you change it?"
-                amsgbox = myMsgBox(strttl, _
+                amsgbox = myMsgBox(strmsg, _
                                     MsgBoxStyle.OkCancel, _
                                     "imr: file path error")
             End If
