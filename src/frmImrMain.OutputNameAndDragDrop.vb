@@ -197,7 +197,7 @@ Partial Public Class frmImrMain
             If i_mempos >= 0 Then
                 tmpfn = PicshowNew(i_mempos).pathname
             Else
-                nfn = imrModule.fnim2wh(tmpfn, hei, wid)
+                nfn = imrModule.fnim2wh(tmpfn, wid, hei)
                 If hei > 0 And wid > 0 Then
                 Else
                     tmpfn = curImdisp.lastOKpath_in
