@@ -173,10 +173,8 @@ Partial Public Class frmImrMain
                 img0.Dispose()
                 img0 = Clipboard.GetImage()
             End If
-            Dim imform As Integer
-            imform = 3   '' 24Bit BMP
             Dim idx1 As Integer
-            idx1 = picshowNewandRGB(screenCaptureFN, xdim, ydim, imform)
+            idx1 = picshowNewandRGB(screenCaptureFN, xdim, ydim, PicSt.outputimage)
             If idx1 < 0 Then Return idx1
             Dim pic1 As frmPicShow
             pic1 = PicshowNew(idx1)

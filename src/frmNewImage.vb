@@ -87,7 +87,7 @@ Public Class frmNewImage
         End If
         newtitle = newtitle & "\" & tbNamenewim.Text
 
-        retval = picshowNewandRGB(newtitle, w, h, 3)
+        retval = picshowNewandRGB(newtitle, w, h, PicSt.outputimage)
         If (retval < 0) Then
             ' Failure resets the slot's mapping to -1 and its load state to -2, as the later
             ' failure path does.
